@@ -1,0 +1,149 @@
+Imports Newtonsoft.Json
+
+Namespace Models
+''' <summary>
+''' Same JSON shape as Client plus a website key. Each PropertyName fixes the wire key, so renaming
+''' a VB property is harmless, but editing a PropertyName breaks existing JSON.
+''' </summary>
+<JsonObject>
+Public Class Relations
+    ''' <summary>
+    ''' All fields start as Nothing and remain so for keys absent from the JSON.
+    ''' </summary>
+    Private _name As String
+    <JsonProperty(PropertyName:="name")>
+    Public Property Name() As String
+        Get
+            Return Me._name
+        End Get
+        Set(value As String)
+            Me._name = value
+        End Set
+    End Property
+
+    Private _street_name As String
+    <JsonProperty(PropertyName:="street_name")>
+    Public Property Street_name() As String
+        Get
+            Return Me._street_name
+        End Get
+        Set(value As String)
+            Me._street_name = value
+        End Set
+    End Property
+
+    Private _street_number As String
+    <JsonProperty(PropertyName:="street_number")>
+    Public Property Street_number() As String
+        Get
+            Return Me._street_number
+        End Get
+        Set(value As String)
+            Me._street_number = value
+        End Set
+    End Property
+
+    Private _zipcode As String
+    <JsonProperty(PropertyName:="zipcode")>
+    Public Property Zipcode() As String
+        Get
+            Return Me._zipcode
+        End Get
+        Set(value As String)
+            Me._zipcode = value
+        End Set
+    End Property
+
+    Private _city As String
+    <JsonProperty(PropertyName:="city")>
+    Public Property City() As String
+        Get
+            Return Me._city
+        End Get
+        Set(value As String)
+            Me._city = value
+        End Set
+    End Property
+
+    Private _country As String
+    <JsonProperty(PropertyName:="country")>
+    Public Property Country() As String
+        Get
+            Return Me._country
+        End Get
+        Set(value As String)
+            Me._country = value
+        End Set
+    End Property
+
+    Private _vat_number As String
+    <JsonProperty(PropertyName:="vat_number")>
+    Public Property Vat_number() As String
+        Get
+            Return Me._vat_number
+        End Get
+        Set(value As String)
+            Me._vat_number = value
+        End Set
+    End Property
+
+    Private _coc_number As String
+    <JsonProperty(PropertyName:="coc_number")>
+    Public Property Coc_number() As String
+        Get
+            Return Me._coc_number
+        End Get
+        Set(value As String)
+            Me._coc_number = value
+        End Set
+    End Property
+
+    Private _phone As String
+    <JsonProperty(PropertyName:="phone")>
+    Public Property Phone() As String
+        Get
+            Return Me._phone
+        End Get
+        Set(value As String)
+            Me._phone = value
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The only key that Client does not have.
+    ''' </summary>
+    Private _website As String
+    <JsonProperty(PropertyName:="website")>
+    Public Property Website() As String
+        Get
+            Return Me._website
+        End Get
+        Set(value As String)
+            Me._website = value
+        End Set
+    End Property
+
+    Private _email As String
+    <JsonProperty(PropertyName:="email")>
+    Public Property Email() As String
+        Get
+            Return Me._email
+        End Get
+        Set(value As String)
+            Me._email = value
+        End Set
+    End Property
+
+    Private _bank_account_number As String
+    <JsonProperty(PropertyName:="bank_account_number")>
+    Public Property Bank_account_number() As String
+        Get
+            Return Me._bank_account_number
+        End Get
+        Set(value As String)
+            Me._bank_account_number = value
+        End Set
+    End Property
+
+End Class
+End Namespace
