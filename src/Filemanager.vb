@@ -84,15 +84,15 @@ Public Class Filemanager
     ''' Index starts at 1, in enumeration order. A missing directory shows a message and yields an
     ''' empty list.
     ''' </summary>
-    Public Function GetFiles(sourceDirectory As String, searchString As String) As List(Of PostStream_Core_API.Models.EMailAtachDGV)
-        GetFiles = New List(Of PostStream_Core_API.Models.EMailAtachDGV)
+    Public Function GetFiles(sourceDirectory As String, searchString As String) As List(Of Global.PostStream_Core_API.Models.EMailAtachDGV)
+        GetFiles = New List(Of Global.PostStream_Core_API.Models.EMailAtachDGV)
         Dim index As Integer = 1
         Try
             Dim info As System.IO.DirectoryInfo = New System.IO.DirectoryInfo(sourceDirectory)
 
             Dim fileList As List(Of IO.FileInfo) = info.GetFiles(searchString).ToList()
             For Each f As System.IO.FileInfo In fileList
-                GetFiles.Add(New PostStream_Core_API.Models.EMailAtachDGV With {.Index = index, .Filename = f.Name})
+                GetFiles.Add(New Global.PostStream_Core_API.Models.EMailAtachDGV With {.Index = index, .Filename = f.Name})
                 index += 1
             Next
 

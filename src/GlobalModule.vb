@@ -1259,9 +1259,9 @@ Public Module GlobalModule
             If tmpHistObj IsNot Nothing Then
                 ' For any other PsVersion, userPath stays empty and the result is just the file
                 ' name.
-                If BasicConfigJson.PsVersion = JsonFunctions.[Module].Enums.PostStreamVersion.V3Standard Then
+                If BasicConfigJson.PsVersion = SW_Info.PsVersion.V_3 Then
                     userPath = LoginRepository.GetUserFilePathByUsernameV3(tmpHistObj.User_aktuell)
-                ElseIf BasicConfigJson.PsVersion = JsonFunctions.[Module].Enums.PostStreamVersion.V4Kopier Then
+                ElseIf BasicConfigJson.PsVersion = SW_Info.PsVersion.V_4 Then
                     userPath = LoginRepository.GetUserFilePathByUsernameV4(tmpHistObj.User_aktuell)
                 End If
 

@@ -10,8 +10,8 @@ Friend Module DocumentRepositorie
     ''' </summary>
     Dim conStr As String = GetDBConStr("Documents")
 
-    Public Function GetDocInHist(_guid As String) As PostStream_Core_API.Models.Historie
-        Dim ret As PostStream_Core_API.Models.Historie = Nothing
+    Public Function GetDocInHist(_guid As String) As Global.PostStream_Core_API.Models.Historie
+        Dim ret As Global.PostStream_Core_API.Models.Historie = Nothing
 
         ' Rows whose state_ is 'gelöscht' are skipped. Because NOT LIKE with a NULL state_ is not
         ' true, rows with a NULL state_ are skipped as well.

@@ -43,7 +43,7 @@ Public Class BasicConfig
 
     ''' <summary> Die Version, welche installiert wird. Default ist die Version 3 </summary>
     <JsonProperty>
-    Public Property PsVersion As Integer = PostStream_Core_API.SW_Info.PsVersion.V_3 ' Enthält die Version die verwendet werden soll 0 = Version 3, 1 = Version 4
+    Public Property PsVersion As Integer = Global.PostStream_Core_API.SW_Info.PsVersion.V_3 ' Enthält die Version die verwendet werden soll 0 = Version 3, 1 = Version 4
 
     ''' <summary>
     ''' Ausgabe als Json String
