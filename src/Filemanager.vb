@@ -242,8 +242,8 @@ Public Class Filemanager
             For i As Integer = 0 To target.Length - 1
                 ' An existing file of that name in dest is kept, and the source file is deleted
                 ' anyway.
-                If Not System.IO.File.Exists(dest + "\" + target(i).Substring(target(i).LastIndexOf("\") + 1)) Then
-                    System.IO.File.Copy(target(i), dest + "\" + target(i).Substring(target(i).LastIndexOf("\") + 1))
+                If Not System.IO.File.Exists(dest + "\" + Path.GetFileName(target(i))) Then
+                    System.IO.File.Copy(target(i), dest + "\" + Path.GetFileName(target(i)))
                 End If
                 System.IO.File.Delete(target(i))
                 MoveFiles = True
@@ -265,10 +265,10 @@ Public Class Filemanager
             For i As Integer = 0 To target.Length - 1
 
                 'Thumbs.db kann nicht gemoved werden!
-                If target(i).Substring(target(i).Length - 4) <> rightString And target(i).Substring(target(i).LastIndexOf("\") + 1).ToLower <> "thumbs.db" Then
+                If target(i).Substring(target(i).Length - 4) <> rightString And Path.GetFileName(target(i)).ToLower <> "thumbs.db" Then
                     ' The timestamp goes down to the second and uses dashes, because colons are
                     ' not allowed in Windows file names.
-                    neu = GetErrorFilesDirectory() + "\--- FehlerhaftesKopiererDateiFormat ---" & Now.ToString("dd.MM.yyyy HH-mm-ss") & "---" + target(i).Substring(target(i).LastIndexOf("\") + 1)
+                    neu = GetErrorFilesDirectory() + "\--- FehlerhaftesKopiererDateiFormat ---" & Now.ToString("dd.MM.yyyy HH-mm-ss") & "---" + Path.GetFileName(target(i))
                     ' Counted before the copy, so a failed copy is still counted.
                     anzahlFehler += 1
                     ' Copy and then delete: if the delete fails, the file remains in both places.

@@ -270,8 +270,8 @@ Public Module ModJsonFunctions
                     File.WriteAllText(opSavePath, jsonString, Encoding.UTF8)
                 Else
                     File.WriteAllText(pathSettingsJson, jsonString, Encoding.UTF8)
-                    success = True
                 End If
+                success = True
 
             Catch ex As Exception
                 success = False
