@@ -4,7 +4,15 @@
 set -uo pipefail
 cd "$(dirname "$0")/.."
 
+dotnet build stubs/SqlServerStandIn -nologo -v q || exit 1
 dotnet build tests/PostStreamCoreAPI.Tests -nologo -v q || exit 1
+
+# The SQL Server stand-in on 127.0.0.1 (basicConfig.json's ServerIP), with new databases.
+data=$(mktemp -d)
+mono stubs/SqlServerStandIn/bin/Debug/net48/SqlServerStandIn.exe "$data" > "$data/stand-in.log" 2>&1 &
+standin=$!
+trap 'kill $standin 2>/dev/null; rm -rf "$data"' EXIT
+for _ in $(seq 50); do grep -q "stand-in on" "$data/stand-in.log" && break; sleep 0.2; done
 
 out=tests/PostStreamCoreAPI.Tests/bin/Debug/net48
 rm -f "$out/results.xml"

@@ -1,4 +1,7 @@
+Imports System.Data.SqlClient
+Imports System.Data.SQLite
 Imports Newtonsoft.Json
+Imports PostStream_Core_API
 Imports PostStream_Core_API.JsonFunctions.Models
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -12,6 +15,7 @@ Public Module TestEnvironment
     Public ReadOnly Root As String = Path.Combine(Path.GetTempPath(), "PostStreamCoreAPI.Tests")
     Public ReadOnly BaseDir As String = AppDomain.CurrentDomain.BaseDirectory
     Private prepared As Boolean
+    Private databasesPrepared As Boolean
 
     Public Function Config() As BasicConfig
         Return New BasicConfig With {
@@ -33,6 +37,42 @@ Public Module TestEnvironment
         File.WriteAllText(Path.Combine(Root, "config", "settings.json"), JsonConvert.SerializeObject(settings))
         prepared = True
     End Sub
+
+    ''' <summary>
+    ''' Makes the databases of a new installation from the shipped schemas: the SQLite settings
+    ''' database, and Accounts and Documents in the SQL Server stand-in, which the test run starts.
+    ''' </summary>
+    Public Sub PrepareDatabases()
+        Prepare()
+        If databasesPrepared Then Return
+        Directory.CreateDirectory(Path.Combine(Root, "Database"))
+        SettingsDb(File.ReadAllText(Path.Combine(BaseDir, "Database", "Settings.sql")))
+        SqlServer("Accounts", File.ReadAllText(Path.Combine(BaseDir, "Database", "Accounts.sql")))
+        SqlServer("Documents", File.ReadAllText(Path.Combine(BaseDir, "Database", "Documents.sql")))
+        databasesPrepared = True
+    End Sub
+
+    ''' <summary>Runs SQL on the SQLite settings database, with values as @p0, @p1, ...</summary>
+    Public Function SettingsDb(sql As String, ParamArray values As Object()) As Object
+        Using connection As New SQLiteConnection("Data Source=" & Config().DbPathSQLite), command As New SQLiteCommand(sql, connection)
+            connection.Open()
+            For i = 0 To values.Length - 1
+                command.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            Return command.ExecuteScalar()
+        End Using
+    End Function
+
+    ''' <summary>Runs SQL on a database of the SQL Server stand-in, with values as @p0, @p1, ...</summary>
+    Public Function SqlServer(database As String, sql As String, ParamArray values As Object()) As Object
+        Using connection As New SqlConnection(GetDBConStr(database)), command As New SqlCommand(sql, connection)
+            connection.Open()
+            For i = 0 To values.Length - 1
+                command.Parameters.AddWithValue("@p" & i, If(values(i), DBNull.Value))
+            Next
+            Return command.ExecuteScalar()
+        End Using
+    End Function
 
     ''' <summary>A new empty folder below the root.</summary>
     Public Function NewFolder(name As String) As String
