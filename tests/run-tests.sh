@@ -16,7 +16,7 @@ for _ in $(seq 50); do grep -q "stand-in on" "$data/stand-in.log" && break; slee
 
 out=tests/PostStreamCoreAPI.Tests/bin/Debug/net48
 rm -f "$out/results.xml"
-(cd "$out" && MONO_IOMAP=all xvfb-run -a mono xunit.console.exe PostStreamCoreAPI.Tests.dll -noappdomain -xml results.xml)
+(cd "$out" && MONO_IOMAP=all xvfb-run -a timeout 600 mono xunit.console.exe PostStreamCoreAPI.Tests.dll -noappdomain -xml results.xml)
 rc=$?
 
 summary=$(grep -o '<assembly [^>]*>' "$out/results.xml" 2>/dev/null)

@@ -6,7 +6,7 @@ CREATE TABLE [dbo].[account] (
     [FirstName] NVARCHAR(255) NULL,
     [LastName] NVARCHAR(255) NULL,
     [FilePath] NVARCHAR(1000) NULL,
-    [isActive] INT NULL,
+    [isActive] INT NOT NULL DEFAULT 0,
     [lastActive] NVARCHAR(50) NULL,
     [Abteilung] NVARCHAR(255) NULL,
     [Farbe] NVARCHAR(50) NULL,
