@@ -37,7 +37,13 @@ Public Class InstallationTests
         Dim outlook = Path.Combine(BaseDir, "Modul MSOutlook", "AddIn")
         Directory.CreateDirectory(outlook)
         Directory.CreateDirectory(Path.Combine(BaseDir, "Stapelverarbeitung", "KopiererIN"))
+        Directory.CreateDirectory(Path.Combine(BaseDir, "Stapelverarbeitung", "MusterScan"))
+        File.WriteAllText(Path.Combine(BaseDir, "Stapelverarbeitung", "MusterScan", "ImagePart1.jpg"), "")
+        File.WriteAllText(Path.Combine(BaseDir, "Stapelverarbeitung", "MusterScan", "ImagePart2.jpg"), "")
         Try
+            Assert.Equal(BaseDir & "Stapelverarbeitung\MusterScan\ImagePart1.jpg", Get_MusterScan_OCRFile1())
+            Assert.Equal(BaseDir & "Stapelverarbeitung\MusterScan\ImagePart2.jpg", Get_MusterScan_OCRFile2())
+            Assert.Equal(work & "OP\Bin", GetEngineDirectory())
             Assert.Equal(Path.Combine(BaseDir, "Modul MSOutlook\AddIn"), GetClientOutlookDirectory())
             Assert.Equal(BaseDir & "Stapelverarbeitung", Get_Stapelverarbeitung())
             Assert.Equal(BaseDir & "Stapelverarbeitung\KopiererIN", Get_KopiererIN())
