@@ -40,7 +40,8 @@ Friend Class TdsSession
                     Case Login7
                         Send(Login(message))
                     Case SqlBatch
-                        Send(Execute(Encoding.Unicode.GetString(message, SkipHeaders(message), message.Length - SkipHeaders(message)), New Dictionary(Of String, Object), False))
+                        Dim start = SkipHeaders(message)
+                        Send(Execute(Encoding.Unicode.GetString(message, start, message.Length - start), New Dictionary(Of String, Object), False))
                     Case Rpc
                         Send(ExecuteSql(message))
                 End Select
