@@ -1010,7 +1010,7 @@ Public Module GlobalModule
 
 
         tmpStr = arbeitsverz & "Stapelverarbeitung\MusterScan\ImagePart1.jpg"
-        If Not filemanager.ExistFile(tmpStr) Then tmpStr = getWorkingEnvironment() & "Stapelverarbeitung\MusterScan\ImagePart1.jpg"
+        If Not filemanager.ExistFile(tmpStr) Then tmpStr = getWorkingEnvironment() & "\Stapelverarbeitung\MusterScan\ImagePart1.jpg"
 
         Return tmpStr
     End Function
@@ -1020,7 +1020,7 @@ Public Module GlobalModule
 
 
         tmpStr = arbeitsverz & "Stapelverarbeitung\MusterScan\ImagePart2.jpg"
-        If Not filemanager.ExistFile(tmpStr) Then tmpStr = getWorkingEnvironment() & "Stapelverarbeitung\MusterScan\ImagePart2.jpg"
+        If Not filemanager.ExistFile(tmpStr) Then tmpStr = getWorkingEnvironment() & "\Stapelverarbeitung\MusterScan\ImagePart2.jpg"
 
         Return tmpStr
     End Function
@@ -1029,9 +1029,8 @@ Public Module GlobalModule
         Dim tmpStr As String
 
         tmpStr = arbeitsverz
-        ' The existence check only decides between arbeitsverz and getWorkingEnvironment. The last
-        ' character is then cut off either way.
-        If Not filemanager.ExistDirectory(tmpStr & "Stapelverarbeitung") Then tmpStr = getWorkingEnvironment()
+        ' Both folders get a closing backslash here, which the next line cuts off.
+        If Not filemanager.ExistDirectory(tmpStr & "Stapelverarbeitung") Then tmpStr = getWorkingEnvironment() & "\"
 
         tmpStr = tmpStr.Substring(0, tmpStr.Length - 1)
 
@@ -1044,7 +1043,7 @@ Public Module GlobalModule
 
 
         tmpStr = arbeitsverz & "Stapelverarbeitung"
-        If Not filemanager.ExistDirectory(tmpStr) Then tmpStr = getWorkingEnvironment() & "Stapelverarbeitung"
+        If Not filemanager.ExistDirectory(tmpStr) Then tmpStr = getWorkingEnvironment() & "\Stapelverarbeitung"
 
         Return tmpStr
     End Function
@@ -1053,15 +1052,15 @@ Public Module GlobalModule
         Dim tmpStr As String
 
         tmpStr = arbeitsverz & "Stapelverarbeitung\KopiererIN"
-        If Not filemanager.ExistDirectory(tmpStr) Then tmpStr = getWorkingEnvironment() & "Stapelverarbeitung\KopiererIN"
+        If Not filemanager.ExistDirectory(tmpStr) Then tmpStr = getWorkingEnvironment() & "\Stapelverarbeitung\KopiererIN"
 
         Return tmpStr
     End Function
 
 
     Public Function GetEngineDirectory() As String
-        Dim tmpStr As String = getWorkingEnvironment() & "Bin"
-        If Not filemanager.ExistDirectory(tmpStr) Then tmpStr = getWorkingEnvironment() & "OP\Bin"
+        Dim tmpStr As String = getWorkingEnvironment() & "\Bin"
+        If Not filemanager.ExistDirectory(tmpStr) Then tmpStr = getWorkingEnvironment() & "\OP\Bin"
 
         Return tmpStr
     End Function
@@ -1126,7 +1125,7 @@ Public Module GlobalModule
             c = Path.Combine(getWorkingEnvironment(), "Assemblies\install_Service" & name & ".bat")
             Dim newtask As New StreamWriter(c, False)
 
-            newtask.WriteLine("sc create postStreamService" & name & " start= auto binPath= """ & getWorkingEnvironment() & "PostStream_Service_" & name & "\bin\Debug\postStreamService" & name & ".exe""")
+            newtask.WriteLine("sc create postStreamService" & name & " start= auto binPath= """ & getWorkingEnvironment() & "\PostStream_Service_" & name & "\bin\Debug\postStreamService" & name & ".exe""")
             newtask.WriteLine("sc failure postStreamService" & name & " reset= 300 actions= restart/5000/restart/30000")
 
             newtask.Close()

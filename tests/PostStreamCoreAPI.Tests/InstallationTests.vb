@@ -21,6 +21,12 @@ Public Class InstallationTests
         Assert.Equal(work & "\PostStreamAppClient.exe", GetPostSreamClientExe())
         Assert.Equal(Path.Combine(work, "Assemblies"), GetClientAssemblyDirectory())
         Assert.Equal(Path.Combine(work, "AnyDesk"), GetClientAnyDeskDirectory())
+        Assert.Equal(work & "\Stapelverarbeitung\MusterScan\ImagePart1.jpg", Get_MusterScan_OCRFile1())
+        Assert.Equal(work & "\Stapelverarbeitung\MusterScan\ImagePart2.jpg", Get_MusterScan_OCRFile2())
+        Assert.Equal(work & "\Stapelverarbeitung", Get_Stapelverarbeitung())
+        Assert.Equal(work & "\Stapelverarbeitung\KopiererIN", Get_KopiererIN())
+        Assert.Equal(work, Get_Root())
+        Assert.Equal(work & "\OP\Bin", GetEngineDirectory())
 
         NewFolder("Manual")
         NewFolder("Stapelverarbeitung/MusterScan")
@@ -36,6 +42,7 @@ Public Class InstallationTests
 
         Dim outlook = Path.Combine(BaseDir, "Modul MSOutlook", "AddIn")
         Directory.CreateDirectory(outlook)
+        Directory.CreateDirectory(Path.Combine(BaseDir, "Bin"))
         Directory.CreateDirectory(Path.Combine(BaseDir, "Stapelverarbeitung", "KopiererIN"))
         Directory.CreateDirectory(Path.Combine(BaseDir, "Stapelverarbeitung", "MusterScan"))
         File.WriteAllText(Path.Combine(BaseDir, "Stapelverarbeitung", "MusterScan", "ImagePart1.jpg"), "")
@@ -43,13 +50,14 @@ Public Class InstallationTests
         Try
             Assert.Equal(BaseDir & "Stapelverarbeitung\MusterScan\ImagePart1.jpg", Get_MusterScan_OCRFile1())
             Assert.Equal(BaseDir & "Stapelverarbeitung\MusterScan\ImagePart2.jpg", Get_MusterScan_OCRFile2())
-            Assert.Equal(work & "OP\Bin", GetEngineDirectory())
+            Assert.Equal(work & "\Bin", GetEngineDirectory())
             Assert.Equal(Path.Combine(BaseDir, "Modul MSOutlook\AddIn"), GetClientOutlookDirectory())
             Assert.Equal(BaseDir & "Stapelverarbeitung", Get_Stapelverarbeitung())
             Assert.Equal(BaseDir & "Stapelverarbeitung\KopiererIN", Get_KopiererIN())
             Assert.Equal(BaseDir.TrimEnd("/"c), Get_Root())
         Finally
             Directory.Delete(Path.Combine(BaseDir, "Modul MSOutlook"), True)
+            Directory.Delete(Path.Combine(BaseDir, "Bin"))
             Directory.Delete(Path.Combine(BaseDir, "Stapelverarbeitung"), True)
         End Try
     End Sub
@@ -121,7 +129,9 @@ Public Class InstallationTests
             Assert.Equal({"sc delete postStreamServiceOCR binPath= """ & Path.Combine(Root, "postStreamServiceOCR.exe") & """"},
                          File.ReadAllLines(Path.Combine(serverAssemblies, "uninstall_ServiceOCR.bat")))
 
-            Assert.Equal(Path.Combine(work, "Assemblies\install_ServiceScan.bat"), Install_Service("Scan", NewFolder("elsewhere")))
+            bat = Install_Service("Scan", NewFolder("elsewhere"))
+            Assert.Equal(Path.Combine(work, "Assemblies\install_ServiceScan.bat"), bat)
+            Assert.Equal("sc create postStreamServiceScan start= auto binPath= """ & work & "\PostStream_Service_Scan\bin\Debug\postStreamServiceScan.exe""", File.ReadAllLines(bat)(0))
             Assert.Equal(Path.Combine(work, "Assemblies\uninstall_ServiceScan.bat"), Uninstall_Service("Scan", Root))
             Assert.True(File.Exists(Path.Combine(assemblies, "uninstall_ServiceScan.bat")))
         Finally
