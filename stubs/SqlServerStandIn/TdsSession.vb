@@ -206,11 +206,13 @@ Friend Class TdsSession
     End Function
 
     ''' <summary>
-    ''' T-SQL to SQLite: three- and two-part names lose their database and schema, and an IDENTITY
-    ''' key becomes SQLite's own row id.
+    ''' T-SQL to SQLite: three- and two-part names lose their database and schema, an NVARCHAR
+    ''' column compares without regard to case as the announced collation Latin1_General_CI_AS
+    ''' does, and an IDENTITY key becomes SQLite's own row id.
     ''' </summary>
     Private Shared Function Translate(sql As String) As String
         sql = Regex.Replace(sql, "(\[?\w+\]?\.)?\[?\bdbo\]?\.", "", RegexOptions.IgnoreCase)
+        sql = Regex.Replace(sql, "\bNVARCHAR\s*\(\s*\w+\s*\)", "$0 COLLATE NOCASE", RegexOptions.IgnoreCase)
         Return Regex.Replace(sql, "\bINT\s+IDENTITY\s*\(\s*\d+\s*,\s*\d+\s*\)(\s+NOT\s+NULL)?\s+PRIMARY\s+KEY", "INTEGER PRIMARY KEY AUTOINCREMENT", RegexOptions.IgnoreCase)
     End Function
 

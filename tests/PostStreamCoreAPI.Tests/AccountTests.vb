@@ -18,6 +18,9 @@ Public Class AccountTests
 
         Assert.StartsWith("$2", GetUser("carla").Password)
         Assert.True(VerifyAccount("carla", "geheim"))
+        Using answer As New DialogAnswer
+            Assert.True(VerifyAccount("Carla", "geheim"))
+        End Using
         Assert.False(VerifyAccount("carla", "falsch"))
     End Sub
 

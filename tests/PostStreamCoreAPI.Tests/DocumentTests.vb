@@ -22,6 +22,7 @@ Public Class DocumentTests
         BasicConfigJson.PsVersion = SW_Info.PsVersion.V_3
 
         Assert.Equal(Path.Combine("/srv/anna", "brief.pdf"), GetDocByGuid("g-v3"))
+        Assert.Equal(Path.Combine("/srv/anna", "brief.pdf"), GetDocByGuid("G-V3"))
         Assert.Equal("anna", GetUserByGUID("g-v3"))
     End Sub
 
