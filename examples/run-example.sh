@@ -3,7 +3,8 @@
 # in the SQL Server stand-in) and asks the example where that document is and who holds it.
 set -euo pipefail
 cd "$(dirname "$0")/.."
-guid=${1:-5d0c7a3e-2f41-4b8e-9c61-0a7e4f2b9d13}
+sample_guid=5d0c7a3e-2f41-4b8e-9c61-0a7e4f2b9d13
+guid=${1:-$sample_guid}
 
 dotnet build stubs/SqlServerStandIn -nologo -v q
 dotnet build examples/SampleSetup -nologo -v q
@@ -16,5 +17,5 @@ trap 'kill $standin 2>/dev/null; rm -rf "$sample"' EXIT
 for _ in $(seq 50); do grep -q "stand-in on" "$sample/stand-in.log" && break; sleep 0.2; done
 
 out=examples/PostStreamExample/bin/Debug/net48
-MONO_IOMAP=all mono examples/SampleSetup/bin/Debug/net48/SampleSetup.exe "$out" "$sample/root" "$guid"
+MONO_IOMAP=all mono examples/SampleSetup/bin/Debug/net48/SampleSetup.exe "$out" "$sample/root" "$sample_guid"
 (cd "$out" && MONO_IOMAP=all mono PostStreamExample.exe "$guid")
