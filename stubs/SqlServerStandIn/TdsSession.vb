@@ -61,7 +61,8 @@ Friend Class TdsSession
             Dim header = ReadExactly(8)
             If header Is Nothing Then Return Nothing
             type = header(0)
-            message.Write(ReadExactly((header(2) * 256 + header(3)) - 8), 0, (header(2) * 256 + header(3)) - 8)
+            Dim length = header(2) * 256 + header(3) - 8
+            message.Write(ReadExactly(length), 0, length)
             If (header(1) And 1) = 1 Then Return message.ToArray()
         Loop
     End Function
