@@ -240,12 +240,11 @@ Public Class Filemanager
             ' Returns True once any file is handled. An empty source gives False. A failure midway
             ' also gives False, though earlier files are already moved.
             For i As Integer = 0 To target.Length - 1
-                ' An existing file of that name in dest is kept, and the source file is deleted
-                ' anyway.
+                ' An existing file of that name in dest is kept, and so is the source file.
                 If Not System.IO.File.Exists(dest + "\" + Path.GetFileName(target(i))) Then
                     System.IO.File.Copy(target(i), dest + "\" + Path.GetFileName(target(i)))
+                    System.IO.File.Delete(target(i))
                 End If
-                System.IO.File.Delete(target(i))
                 MoveFiles = True
             Next
         Catch ex As Exception

@@ -36,7 +36,7 @@ Public Class FilemanagerTests
         Assert.True(fm.DeleteFile2(Path.Combine(dst, "c.pdf")))
 
         Assert.True(fm.MoveFiles(src, dst))
-        Assert.Empty(Directory.GetFiles(src))
+        Assert.Equal({"a.jpg"}, Directory.GetFiles(src).Select(AddressOf Path.GetFileName))
         Assert.Equal({"ImagePart1.jpg", "a.jpg", "b.pdf"}, Directory.GetFiles(dst).Select(AddressOf Path.GetFileName).OrderBy(Function(n) n, StringComparer.Ordinal))
 
         Assert.True(fm.DeleteSpezFiles(dst, "Image"))
