@@ -1270,7 +1270,7 @@ Public Module GlobalModule
             End If
         Catch ex As Exception
 
-            Throw ex.InnerException
+            Throw
         End Try
 
         Return foundDocIn
@@ -1290,7 +1290,7 @@ Public Module GlobalModule
 
             End If
         Catch ex As Exception
-            Throw ex.InnerException
+            Throw
         End Try
 
         Return foundDocIn

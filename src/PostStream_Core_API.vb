@@ -36,7 +36,7 @@ Public Module PostStream_Core_API
                 path = SearchDocInArchiv(_guid)
             End If
         Catch ex As Exception
-            Throw ex.InnerException
+            Throw
         End Try
         Return path
     End Function
@@ -64,7 +64,7 @@ Public Module PostStream_Core_API
                 End If
             End If
         Catch ex As Exception
-            Throw ex.InnerException
+            Throw
         End Try
 
         Return usr

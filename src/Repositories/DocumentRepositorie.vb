@@ -37,7 +37,7 @@ Friend Module DocumentRepositorie
                 End While
             End If
         Catch ex As SqlException
-            Throw ex.InnerException
+            Throw
         Finally
             If sqlda IsNot Nothing Then
                 sqlda.Close()
@@ -76,7 +76,7 @@ Friend Module DocumentRepositorie
                 End While
             End If
         Catch ex As SqlException
-            Throw ex.InnerException
+            Throw
         Finally
             cmd.Dispose()
             If sqlda IsNot Nothing Then

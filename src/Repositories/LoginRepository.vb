@@ -718,7 +718,7 @@ Public Module LoginRepository
             If Not sqlConnection2.State = ConnectionState.Open Then sqlConnection2.Open()
             filePath = CStr(sqliteCmd.ExecuteScalar)
         Catch ex As SqlClient.SqlException
-            Throw ex.InnerException
+            Throw
         Finally
             sqliteCmd.Dispose()
             If Not sqlConnection2.State = ConnectionState.Closed Then
@@ -771,7 +771,7 @@ Public Module LoginRepository
             If sqliteConnection.State <> ConnectionState.Open Then sqliteConnection.Open()
             filePath = CStr(sqliteCmd.ExecuteScalar)
         Catch ex As SQLiteException
-            Throw ex.InnerException
+            Throw
         Finally
             sqliteCmd.Dispose()
             If sqliteConnection.State <> ConnectionState.Closed Then sqliteConnection.Close()

@@ -52,6 +52,35 @@ Public Class DocumentTests
         Assert.Equal("", GetUserByGUID("g-archiv"))
     End Sub
 
+    ''' <summary>Runs the lookup while the table is renamed, as if it were missing.</summary>
+    Private Shared Sub WithoutTable(table As String, lookup As Action, Optional settingsDb As Boolean = False)
+        Dim rename = "ALTER TABLE {0} RENAME TO {1}"
+        Dim run = Sub(sql As String) If settingsDb Then TestEnvironment.SettingsDb(sql) Else SqlServer(If(table = "account", "Accounts", "Documents"), sql)
+        run(String.Format(rename, table, table & "_weg"))
+        Try
+            lookup()
+        Finally
+            run(String.Format(rename, table & "_weg", table))
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DatabaseErrors_ReachTheCaller()
+        AddHistory("g-error", "fehler.pdf", "anna", "im Postfach")
+        WithoutTable("historie", Sub()
+                                     Assert.Throws(Of SqlClient.SqlException)(Function() GetDocByGuid("g-error"))
+                                     Assert.Throws(Of SqlClient.SqlException)(Function() GetUserByGUID("g-error"))
+                                 End Sub)
+        WithoutTable("document", Sub() Assert.Throws(Of SqlClient.SqlException)(Function() GetDocByGuid("g-unknown")))
+        WithoutTable("Accounts", Sub() Assert.Throws(Of SQLite.SQLiteException)(Function() GetDocByGuid("g-error")), True)
+        BasicConfigJson.PsVersion = SW_Info.PsVersion.V_4
+        Try
+            WithoutTable("account", Sub() Assert.Throws(Of SqlClient.SqlException)(Function() GetDocByGuid("g-error")))
+        Finally
+            BasicConfigJson.PsVersion = SW_Info.PsVersion.V_3
+        End Try
+    End Sub
+
     <Fact>
     Public Sub DeletedOrUnknownDocument_IsNotFound()
         AddHistory("g-deleted", "weg.pdf", "anna", "gelöscht")
