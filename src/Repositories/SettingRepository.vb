@@ -92,7 +92,7 @@ Public Module SettingRepository
                 sqlCon.Open()
                 sqlCmd.Parameters.AddWithValue("@Name", settingName)
                 result = sqlCmd.ExecuteScalar()
-                If Not IsDBNull(result) Then
+                If result IsNot Nothing AndAlso Not IsDBNull(result) Then
                     value = result.ToString
                 End If
             Catch ex As SQLiteException
@@ -136,7 +136,7 @@ Public Module SettingRepository
                 sqlCon.Open()
                 sqlCmd.Parameters.AddWithValue("@Name", settingName)
                 result = sqlCmd.ExecuteScalar()
-                If Not IsDBNull(result) Then
+                If result IsNot Nothing AndAlso Not IsDBNull(result) Then
                     value = result.ToString
                 End If
             Catch ex As SQLiteException

@@ -23,6 +23,11 @@ Public Class SettingsTableTests
         Assert.Equal("Berater 2", SettingRepository.GetSettingValuebyName("tbx_Berater"))
         Assert.Equal("", SettingRepository.GetSettingValuebyName("tbx_datev"))
         Assert.Null(GlobalModule.GetSettingValuebyName("keine Einstellung"))
+        Using answer As New DialogAnswer
+            Assert.Equal("", SettingRepository.GetSettingValuebyName("keine Einstellung"))
+            Assert.Equal("", GetSettingBeschreibungbyName("keine Einstellung"))
+            Assert.Equal(0, answer.Count)
+        End Using
     End Sub
 
     <Fact>
