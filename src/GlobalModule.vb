@@ -644,6 +644,7 @@ Public Module GlobalModule
 
         Dim filename As String
         For Each tempvariable In FileGroup
+            If Not Path.GetExtension(tempvariable).ToLower.Equals(".msi") Then Continue For
             filename = Path.GetFileName(tempvariable)
             Source = Path.Combine(sourceDir, filename)
             Dest = Path.Combine(destDir, filename)

@@ -144,7 +144,9 @@ Public Class InstallationTests
         Dim update = NewFolder("Update")
         Dim client = NewFolder("client")
         Dim msi = Path.Combine(update, "Setup.msi"), local = Path.Combine(client, "Update", "Setup.msi")
+        File.WriteAllText(Path.Combine(update, "Liesmich.txt"), "")
         File.WriteAllText(msi, "neu")
+        File.WriteAllText(Path.Combine(update, "Version.txt"), "")
         File.SetLastWriteTime(msi, New Date(2026, 3, 1))
         Assert.True(CheckVersion(client))
 
