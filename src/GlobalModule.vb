@@ -714,15 +714,18 @@ Public Module GlobalModule
         Dim Connection As New SQLiteConnection(DBConStr)
         Dim command As New SQLiteCommand(sqlCmd, Connection)
         command.Parameters.AddWithValue("@Name", settingName)
-        Connection.Open()
+        Try
+            Connection.Open()
 
-        ' ExecuteScalar yields Nothing when no row matches, and CStr keeps it Nothing. Callers
-        ' that call string methods on the result need the setting row to exist.
-        settingValue = CStr(command.ExecuteScalar())
+            ' ExecuteScalar yields Nothing when no row matches, and CStr keeps it Nothing. Callers
+            ' that call string methods on the result need the setting row to exist.
+            settingValue = CStr(command.ExecuteScalar())
 
-        command.Dispose()
-        Connection.Close()
-        Connection.Dispose()
+        Finally
+            command.Dispose()
+            Connection.Close()
+            Connection.Dispose()
+        End Try
 
 
         Return settingValue

@@ -255,7 +255,7 @@ Public Module LoginRepository
                            .LastName = sqliteDR("lastname").ToString,
                            .FilePath = sqliteDR("filepath").ToString
                         }
-                    If Not IsDBNull(sqliteDR("isActive").ToString) Then
+                    If Not IsDBNull(sqliteDR("isActive")) Then
                         tempUser.UserActive = CInt(sqliteDR("isActive").ToString)
                     Else
                         tempUser.UserActive = 0
