@@ -290,18 +290,16 @@ Public Module GlobalModule
             ' DPI is derived from the quality level: 0 gives 200, 1 gives 300, 2 gives 400, and
             ' any other value (negative or 3 and up) gives 600. It is assigned before the quality
             ' field is stored.
-            iOCRTool_PDFXEdit_DPI = New Func(Of Integer)(Function()
-                                                             Select Case value
-                                                                 Case 0
-                                                                     Return DPI.Niedrig
-                                                                 Case 1
-                                                                     Return DPI.Mittel
-                                                                 Case 2
-                                                                     Return DPI.Hoch
-                                                                 Case Else
-                                                                     Return DPI.Sehr_hoch
-                                                             End Select
-                                                         End Function).Invoke()
+            Select Case value
+                Case 0
+                    iOCRTool_PDFXEdit_DPI = DPI.Niedrig
+                Case 1
+                    iOCRTool_PDFXEdit_DPI = DPI.Mittel
+                Case 2
+                    iOCRTool_PDFXEdit_DPI = DPI.Hoch
+                Case Else
+                    iOCRTool_PDFXEdit_DPI = DPI.Sehr_hoch
+            End Select
             _iOCRTool_PDFXEdit_Quality = value
         End Set
     End Property
@@ -593,12 +591,10 @@ Public Module GlobalModule
     ''' <returns></returns>
     Public Function GetDBConStr(database As String) As String
         Dim retStr As String
-        Dim _servername As String
-        _servername = servername
         ' Example with servername "srv", instance "POSTSTREAM" and database "X": "
         ' Server=srv\POSTSTREAM;Database=X;User=...;Pwd=...". The leading space is part of the
         ' string.
-        retStr = " Server=" & _servername & "\" & SW_Info.InstanceName & ";Database=" & database & ";User=" & SW_Info.sqlServerLogin & ";Pwd=" & SW_Info.password
+        retStr = " Server=" & servername & "\" & SW_Info.InstanceName & ";Database=" & database & ";User=" & SW_Info.sqlServerLogin & ";Pwd=" & SW_Info.password
 
         Return retStr
     End Function
