@@ -209,7 +209,7 @@ Public Module GlobalModule
         End Set
     End Property
 
-    Private ReadOnly zeilen4 As New List(Of String)
+    Private ReadOnly basicConfigZeilen As New List(Of String)
 
     Private _TextBoxSource As String
     Private _TextBoxSource_EO As String
@@ -627,7 +627,7 @@ Public Module GlobalModule
     ''' <returns></returns>
     Public Function CheckVersion(ByVal startuppath As String) As Boolean
         Dim erfuelltBedingung As Boolean = False
-        Dim tempvariable As String
+        Dim updateFile As String
         Dim sourceDir As String = Path.Combine(serverRoot, "Update")
         Dim destDir As String = Path.Combine(startuppath, "Update")
 
@@ -639,9 +639,9 @@ Public Module GlobalModule
         Dim FehlerBedingung As Boolean = False
 
         Dim filename As String
-        For Each tempvariable In FileGroup
-            If Not Path.GetExtension(tempvariable).ToLower.Equals(".msi") Then Continue For
-            filename = Path.GetFileName(tempvariable)
+        For Each updateFile In FileGroup
+            If Not Path.GetExtension(updateFile).ToLower.Equals(".msi") Then Continue For
+            filename = Path.GetFileName(updateFile)
             Source = Path.Combine(sourceDir, filename)
             Dest = Path.Combine(destDir, filename)
         Next
@@ -848,12 +848,12 @@ Public Module GlobalModule
     ''' </summary>
     ''' 
     Public Function ChangePSVersion() As Boolean
-        Dim W1 As Boolean = False
+        Dim success As Boolean = False
 
         ' True: config angelegen, false: client
-        Dim BC = False
-        Dim SE = False
-        Dim RK = False
+        Dim basicConfigWritten = False
+        Dim settingsExported = False
+        Dim regKeyExported = False
         Dim PSServerName = "PostStreamServer"
         Dim pfadForSqlLiteDB = "\Database\settings.s3db"
         ' If no share with this name exists, the result is an empty string and the SQLite path
@@ -862,7 +862,7 @@ Public Module GlobalModule
         Dim pfadToServerConfig = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86).ToString, "CyveZo\PostStream Server")
 
         'Basic Config daten aus Registry lesen und an neue version übergeben 
-        BC = ModJsonFunctions.WriteBasicConfig(New JsonFunctions.Models.BasicConfig With {
+        basicConfigWritten = ModJsonFunctions.WriteBasicConfig(New JsonFunctions.Models.BasicConfig With {
                                                    .DbPathSQLite = freigabe & pfadForSqlLiteDB,
                                                    .PsRoot = freigabe,
                                                     .ServerIP = GetIpFromSystem.IpV4,
@@ -883,25 +883,25 @@ Public Module GlobalModule
             Return False
         End Try
 
-        If BC = True Then
+        If basicConfigWritten = True Then
             InitConfig()
 
-            SE = ExportSettings()
+            settingsExported = ExportSettings()
 
-            RK = ExportReg()
+            regKeyExported = ExportReg()
 
         Else
             Return False
         End If
 
         ' Success requires both the settings export and the registration key export.
-        If SE AndAlso RK = True Then
-            W1 = True
+        If settingsExported AndAlso regKeyExported = True Then
+            success = True
         Else
-            W1 = False
+            success = False
         End If
 
-        Return W1
+        Return success
     End Function
 
     Public Function ExportSettings() As Boolean
@@ -956,10 +956,10 @@ Public Module GlobalModule
     End Function
 
     Public Function ExportReg() As Boolean
-        Dim l As New Licensing.Scanner
+        Dim scanner As New Licensing.Scanner
         ' The registration key is stored as a single entry bound to this machine's hardware
         ' fingerprint.
-        Dim clientFingerprint As String = l.GetHardwareFingerprint()
+        Dim clientFingerprint As String = scanner.GetHardwareFingerprint()
 
         Return ModJsonFunctions.WriteJsonRegKey(New JsonFunctions.Models.RegKeys With {
             .k = New System.Collections.Generic.List(Of JsonFunctions.Models.Key) From {
@@ -978,11 +978,11 @@ Public Module GlobalModule
     ''' <param name="ShareName"></param>
     ''' <returns></returns>
     Public Function GetFreigabeUNC(ShareName As String) As String
-        Dim Q = New ManagementObjectSearcher("SELECT * FROM Win32_Share")
+        Dim searcher = New ManagementObjectSearcher("SELECT * FROM Win32_Share")
         Dim UNCPath As String = String.Empty
 
         Try
-            For Each Share As ManagementObject In Q.Get()
+            For Each Share As ManagementObject In searcher.Get()
                 If Share.Properties("Name").Value.ToString = ShareName Then
                     ' Example: share "PostStreamServer" on host "SRV" gives
                     ' "\\SRV\PostStreamServer". If several shares match, the last one wins.
@@ -995,7 +995,7 @@ Public Module GlobalModule
             MessageBox.Show(ex.ToString)
             Return UNCPath
         Finally
-            Q.Dispose()
+            searcher.Dispose()
         End Try
     End Function
 
@@ -1068,14 +1068,14 @@ Public Module GlobalModule
     Function Install_Service(ByVal name As String) As String
 
         Dim filemanager = New Filemanager
-        Dim c As String
+        Dim batchFile As String
 
         ' The release branch is taken only when the batch file already exists. It is then
         ' overwritten, since the StreamWriter does not append.
         If filemanager.ExistFile(Path.Combine(arbeitsverz, "Assemblies\install_Service" & name & ".bat")) Then
             ' release Version:
-            c = Path.Combine(arbeitsverz, "Assemblies\install_Service" & name & ".bat")
-            Dim newtask As New StreamWriter(c, False)
+            batchFile = Path.Combine(arbeitsverz, "Assemblies\install_Service" & name & ".bat")
+            Dim newtask As New StreamWriter(batchFile, False)
 
             ' sc needs the space after each "=". The service is created with automatic start.
             newtask.WriteLine("sc create postStreamService" & name & " start= auto binPath= """ & Path.Combine(arbeitsverz, "postStreamService" & name & ".exe") & """")
@@ -1088,8 +1088,8 @@ Public Module GlobalModule
             Return Path.Combine(arbeitsverz, "Assemblies\install_Service" & name & ".bat")
         Else
             ' debug version:
-            c = Path.Combine(getWorkingEnvironment(), "Assemblies\install_Service" & name & ".bat")
-            Dim newtask As New StreamWriter(c, False)
+            batchFile = Path.Combine(getWorkingEnvironment(), "Assemblies\install_Service" & name & ".bat")
+            Dim newtask As New StreamWriter(batchFile, False)
 
             newtask.WriteLine("sc create postStreamService" & name & " start= auto binPath= """ & Path.Combine(getWorkingEnvironment(), "PostStream_Service_" & name & "\bin\Debug\postStreamService" & name & ".exe") & """")
             newtask.WriteLine("sc failure postStreamService" & name & " reset= 300 actions= restart/5000/restart/30000")
@@ -1107,12 +1107,12 @@ Public Module GlobalModule
     Function Install_Service(ByVal name As String, ByVal serverRoot As String) As String
 
         Dim filemanager = New Filemanager
-        Dim c As String
+        Dim batchFile As String
 
         If filemanager.ExistFile(Path.Combine(serverRoot, "Assemblies\install_Service" & name & ".bat")) Then
             ' release Version:
-            c = Path.Combine(serverRoot, "Assemblies\install_Service" & name & ".bat")
-            Dim newtask As New StreamWriter(c, False)
+            batchFile = Path.Combine(serverRoot, "Assemblies\install_Service" & name & ".bat")
+            Dim newtask As New StreamWriter(batchFile, False)
 
             newtask.WriteLine("sc create postStreamService" & name & " start= auto binPath= """ & Path.Combine(serverRoot, "postStreamService" & name & ".exe") & """")
             newtask.WriteLine("sc failure postStreamService" & name & " reset= 300 actions= restart/5000/restart/30000")
@@ -1122,8 +1122,8 @@ Public Module GlobalModule
             Return Path.Combine(serverRoot, "Assemblies\install_Service" & name & ".bat")
         Else
             ' debug version:
-            c = Path.Combine(getWorkingEnvironment(), "Assemblies\install_Service" & name & ".bat")
-            Dim newtask As New StreamWriter(c, False)
+            batchFile = Path.Combine(getWorkingEnvironment(), "Assemblies\install_Service" & name & ".bat")
+            Dim newtask As New StreamWriter(batchFile, False)
 
             newtask.WriteLine("sc create postStreamService" & name & " start= auto binPath= """ & getWorkingEnvironment() & "\PostStream_Service_" & name & "\bin\Debug\postStreamService" & name & ".exe""")
             newtask.WriteLine("sc failure postStreamService" & name & " reset= 300 actions= restart/5000/restart/30000")
@@ -1138,12 +1138,12 @@ Public Module GlobalModule
     Function Uninstall_Service(ByVal name As String) As String
 
         Dim filemanager = New Filemanager
-        Dim c As String
+        Dim batchFile As String
 
         If filemanager.ExistFile(Path.Combine(arbeitsverz, "Assemblies\uninstall_Service" & name & ".bat")) Then
             ' release Version:
-            c = arbeitsverz & "Assemblies\uninstall_Service" & name & ".bat"
-            Dim newtask As New StreamWriter(c, False)
+            batchFile = arbeitsverz & "Assemblies\uninstall_Service" & name & ".bat"
+            Dim newtask As New StreamWriter(batchFile, False)
 
 
             newtask.WriteLine("sc delete postStreamService" & name & " binPath= """ & Path.Combine(arbeitsverz, "postStreamService" & name & ".exe") & """")
@@ -1153,8 +1153,8 @@ Public Module GlobalModule
             Return Path.Combine(arbeitsverz, "Assemblies\uninstall_Service" & name & ".bat")
         Else
             ' debug version:
-            c = Path.Combine(getWorkingEnvironment(), "Assemblies\uninstall_Service" & name & ".bat")
-            Dim newtask As New StreamWriter(c, False)
+            batchFile = Path.Combine(getWorkingEnvironment(), "Assemblies\uninstall_Service" & name & ".bat")
+            Dim newtask As New StreamWriter(batchFile, False)
 
 
             newtask.WriteLine("sc delete postStreamService" & name & " binPath= """ & Path.Combine(getWorkingEnvironment(), "PostStream_Service_" & name & "\bin\Debug\postStreamService" & name & ".exe") & """")
@@ -1169,12 +1169,12 @@ Public Module GlobalModule
     Function Uninstall_Service(ByVal name As String, ByVal serverRoot As String) As String
 
         Dim filemanager = New Filemanager
-        Dim c As String
+        Dim batchFile As String
 
         If filemanager.ExistFile(Path.Combine(serverRoot, "Assemblies\uninstall_Service" & name & ".bat")) Then
             ' release Version:
-            c = Path.Combine(serverRoot, "Assemblies\uninstall_Service" & name & ".bat")
-            Dim newtask As New StreamWriter(c, False)
+            batchFile = Path.Combine(serverRoot, "Assemblies\uninstall_Service" & name & ".bat")
+            Dim newtask As New StreamWriter(batchFile, False)
 
 
             newtask.WriteLine("sc delete postStreamService" & name & " binPath= """ & Path.Combine(serverRoot, "postStreamService" & name & ".exe") & """")
@@ -1184,8 +1184,8 @@ Public Module GlobalModule
             Return Path.Combine(serverRoot, "Assemblies\uninstall_Service" & name & ".bat")
         Else
             ' debug version:
-            c = Path.Combine(getWorkingEnvironment(), "Assemblies\uninstall_Service" & name & ".bat")
-            Dim newtask As New StreamWriter(c, False)
+            batchFile = Path.Combine(getWorkingEnvironment(), "Assemblies\uninstall_Service" & name & ".bat")
+            Dim newtask As New StreamWriter(batchFile, False)
 
 
             newtask.WriteLine("sc delete postStreamService" & name & " binPath= """ & Path.Combine(getWorkingEnvironment(), "PostStream_Service_" & name & "\bin\Debug\postStreamService" & name & ".exe") & """")
@@ -1215,22 +1215,22 @@ Public Module GlobalModule
         If filemanager.ExistFile(Get_BasicConfig()) Then
 
             Dim reader As New StreamReader(Get_BasicConfig())
-            zeilen4.Clear()
+            basicConfigZeilen.Clear()
 
             While Not reader.EndOfStream
-                zeilen4.Add(reader.ReadLine())
+                basicConfigZeilen.Add(reader.ReadLine())
             End While
 
             reader.Close()
 
             ' The root is read from the eleventh line (index 10). ElementAt throws if the file has
             ' fewer lines.
-            GlobalModule.serverRoot = zeilen4.ElementAt(10)
+            GlobalModule.serverRoot = basicConfigZeilen.ElementAt(10)
 
             ' If PostStreamAppServer.exe is not under the configured root, a fixed Program Files
             ' (x86) location is used instead.
             If Not File.Exists(Path.Combine(GlobalModule.serverRoot, "PostStreamAppServer.exe")) Then
-                GlobalModule.serverRoot = Path.Combine("C:\Program Files (x86)\CyveZo\PostStream Server")
+                GlobalModule.serverRoot = "C:\Program Files (x86)\CyveZo\PostStream Server"
             End If
 
         Else
@@ -1239,7 +1239,7 @@ Public Module GlobalModule
                 GlobalModule.serverRoot = BasicConfigJson.PsRoot
 
                 If Not File.Exists(Path.Combine(GlobalModule.serverRoot, "PostStreamAppServer.exe")) Then
-                    GlobalModule.serverRoot = Path.Combine("C:\Program Files (x86)\CyveZo\PostStream Server")
+                    GlobalModule.serverRoot = "C:\Program Files (x86)\CyveZo\PostStream Server"
                 End If
             End If
         End If
