@@ -46,16 +46,16 @@ Public Module PostStream_Core_API
         Dim hist As Historie = Nothing
         Try
             hist = DocumentRepositorie.GetDocInHist(docGuid)
-            ' PsVersion 0 returns the stored user as-is. PsVersion 1 maps it to a username and
+            ' PsVersion V_3 returns the stored user as-is. PsVersion V_4 maps it to a username and
             ' falls back to the stored value when no name is found. Any other PsVersion, or no
             ' history entry, returns an empty string.
-            If BasicConfigJson.PsVersion = 0 Then
+            If BasicConfigJson.PsVersion = SW_Info.PsVersion.V_3 Then
                 If hist IsNot Nothing Then
                     usr = hist.User_aktuell
                 Else
                     usr = String.Empty
                 End If
-            ElseIf BasicConfigJson.PsVersion = 1 Then
+            ElseIf BasicConfigJson.PsVersion = SW_Info.PsVersion.V_4 Then
                 If hist IsNot Nothing Then
                     usr = LoginRepository.GetUsernameByUuid(hist.User_aktuell)
                     If usr = String.Empty Then
