@@ -88,10 +88,6 @@ Public Module LoginRepository
         End If
 
 
-        Dim temp__overSaveVersion As Integer = BooleanToInt(cbxOverSaveVersion)
-        Dim temp__cbxGlobalePostfachsuche As Integer = BooleanToInt(cbxGlobalePostfachsuche)
-        Dim temp__cbxGlobalePostfachsucheOpen As Integer = BooleanToInt(cbxGlobalePostfachsucheOpen)
-        Dim temp__biZugriff As Integer = BooleanToInt(ckBIZugriff)
 
         Dim sqlQueryCheck As String = "SELECT count(id) FROM account WHERE Username = @username"
         Dim sqlQuery As String =
@@ -109,10 +105,10 @@ Public Module LoginRepository
         cmdUserInsert.Parameters.AddWithValue("@filePath", If(FilePath, String.Empty))
         cmdUserInsert.Parameters.AddWithValue("@abteilung", If(Abteilung, String.Empty))
         cmdUserInsert.Parameters.AddWithValue("@farbe", If(Farbe, String.Empty))
-        cmdUserInsert.Parameters.AddWithValue("@overSaveVersion", temp__overSaveVersion)
-        cmdUserInsert.Parameters.AddWithValue("@globalePostfachsuche", temp__cbxGlobalePostfachsuche)
-        cmdUserInsert.Parameters.AddWithValue("@globalePostfachsucheOpen", temp__cbxGlobalePostfachsucheOpen)
-        cmdUserInsert.Parameters.AddWithValue("@bi", temp__biZugriff)
+        cmdUserInsert.Parameters.AddWithValue("@overSaveVersion", BooleanToInt(cbxOverSaveVersion))
+        cmdUserInsert.Parameters.AddWithValue("@globalePostfachsuche", BooleanToInt(cbxGlobalePostfachsuche))
+        cmdUserInsert.Parameters.AddWithValue("@globalePostfachsucheOpen", BooleanToInt(cbxGlobalePostfachsucheOpen))
+        cmdUserInsert.Parameters.AddWithValue("@bi", BooleanToInt(ckBIZugriff))
         cmdUserInsert.Parameters.AddWithValue("@uuid", If(uuid, String.Empty))
         Dim checkUserinsert As Boolean = False
         Try
@@ -174,10 +170,6 @@ Public Module LoginRepository
                           ByVal ckBIZugriff As Boolean,
                           Optional ByVal password As String = "")
 
-        Dim temp__overSaveVersion As Integer = BooleanToInt(cbxOverSaveVersion)
-        Dim temp__cbxGlobalePostfachsuche As Integer = BooleanToInt(cbxGlobalePostfachsuche)
-        Dim temp__cbxGlobalePostfachsucheOpen As Integer = BooleanToInt(cbxGlobalePostfachsucheOpen)
-        Dim temp__biZugriff As Integer = BooleanToInt(ckBIZugriff)
 
 
         Dim sqlQuery As String = String.Empty
@@ -204,10 +196,10 @@ Public Module LoginRepository
         cmd.Parameters.AddWithValue("@filePath", If(filePath, String.Empty))
         cmd.Parameters.AddWithValue("@abteilung", If(Abteilung, String.Empty))
         cmd.Parameters.AddWithValue("@farbe", If(Farbe, String.Empty))
-        cmd.Parameters.AddWithValue("@overSaveVersion", temp__overSaveVersion)
-        cmd.Parameters.AddWithValue("@globalePostfachsuche", temp__cbxGlobalePostfachsuche)
-        cmd.Parameters.AddWithValue("@globalePostfachsucheOpen", temp__cbxGlobalePostfachsucheOpen)
-        cmd.Parameters.AddWithValue("@bi", temp__biZugriff)
+        cmd.Parameters.AddWithValue("@overSaveVersion", BooleanToInt(cbxOverSaveVersion))
+        cmd.Parameters.AddWithValue("@globalePostfachsuche", BooleanToInt(cbxGlobalePostfachsuche))
+        cmd.Parameters.AddWithValue("@globalePostfachsucheOpen", BooleanToInt(cbxGlobalePostfachsucheOpen))
+        cmd.Parameters.AddWithValue("@bi", BooleanToInt(ckBIZugriff))
         cmd.Parameters.AddWithValue("@id", If(id, String.Empty))
         Try
             If Not sqlConnection1.State = ConnectionState.Open Then sqlConnection1.Open()
