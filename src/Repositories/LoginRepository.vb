@@ -27,15 +27,15 @@ Public Module LoginRepository
         Dim sqlQueryIsUserAvail As String = "SELECT count(id) FROM account WHERE Username = @username"
         Dim sqlConnection1 As New SqlClient.SqlConnection(mssqlConStr)
         Dim cmd As New SqlClient.SqlCommand(sqlQueryIsUserAvail, sqlConnection1)
-        Dim cmdIsActiv As New SqlClient.SqlCommand(sqlQuery, sqlConnection1)
+        Dim cmdPassword As New SqlClient.SqlCommand(sqlQuery, sqlConnection1)
         cmd.Parameters.AddWithValue("@username", If(username, String.Empty))
-        cmdIsActiv.Parameters.AddWithValue("@username", If(username, String.Empty))
+        cmdPassword.Parameters.AddWithValue("@username", If(username, String.Empty))
 
         Try
             If Not sqlConnection1.State = ConnectionState.Open Then sqlConnection1.Open()
             Dim AvailUser As Integer = CInt(cmd.ExecuteScalar)
             If AvailUser = 1 Then
-                sBlowFishPassword = CStr(cmdIsActiv.ExecuteScalar).Trim
+                sBlowFishPassword = CStr(cmdPassword.ExecuteScalar).Trim
                 'hier checken gegen blowfish passworthash
                 Try
                     check = Crypter.CheckPassword(password, sBlowFishPassword)
@@ -59,7 +59,7 @@ Public Module LoginRepository
             MsgBox("Fehler in VerifyAccount: " & ex.Message.ToString)
         Finally
             cmd.Dispose()
-            cmdIsActiv.Dispose()
+            cmdPassword.Dispose()
             If Not sqlConnection1.State = ConnectionState.Closed Then
                 sqlConnection1.Close()
                 sqlConnection1.Dispose()
@@ -230,67 +230,67 @@ Public Module LoginRepository
         End If
 
         Dim sqlConnection2 As New SqlClient.SqlConnection(mssqlConStr)
-        Dim sqliteCmd As New SqlClient.SqlCommand(sqlQuery, sqlConnection2)
-        sqliteCmd.Parameters.AddWithValue("@uuid", If(uuid, String.Empty))
-        Dim sqliteDR As SqlClient.SqlDataReader = Nothing
+        Dim sqlCmd As New SqlClient.SqlCommand(sqlQuery, sqlConnection2)
+        sqlCmd.Parameters.AddWithValue("@uuid", If(uuid, String.Empty))
+        Dim sqlDR As SqlClient.SqlDataReader = Nothing
 
         Try
             If Not sqlConnection2.State = ConnectionState.Open Then sqlConnection2.Open()
-            sqliteDR = sqliteCmd.ExecuteReader
-            If sqliteDR IsNot Nothing AndAlso sqliteDR.HasRows Then
-                Do While sqliteDR.Read = True
+            sqlDR = sqlCmd.ExecuteReader
+            If sqlDR IsNot Nothing AndAlso sqlDR.HasRows Then
+                Do While sqlDR.Read = True
                     tempUser = New User With {
-                           .Id = sqliteDR("id").ToString,
-                           .Username = sqliteDR("username").ToString,
-                           .Password = sqliteDR("pwd").ToString,
-                           .FirstName = sqliteDR("firstname").ToString,
-                           .LastName = sqliteDR("lastname").ToString,
-                           .FilePath = sqliteDR("filepath").ToString
+                           .Id = sqlDR("id").ToString,
+                           .Username = sqlDR("username").ToString,
+                           .Password = sqlDR("pwd").ToString,
+                           .FirstName = sqlDR("firstname").ToString,
+                           .LastName = sqlDR("lastname").ToString,
+                           .FilePath = sqlDR("filepath").ToString
                         }
-                    If Not IsDBNull(sqliteDR("isActive")) Then
-                        tempUser.UserActive = CInt(sqliteDR("isActive").ToString)
+                    If Not IsDBNull(sqlDR("isActive")) Then
+                        tempUser.UserActive = CInt(sqlDR("isActive").ToString)
                     Else
                         tempUser.UserActive = 0
                     End If
-                    If Not IsDBNull(sqliteDR("lastActive").ToString) Then
-                        tempUser.LastActiv = sqliteDR("lastActive").ToString
+                    If Not IsDBNull(sqlDR("lastActive").ToString) Then
+                        tempUser.LastActiv = sqlDR("lastActive").ToString
                     Else
                         tempUser.LastActiv = String.Empty
                     End If
-                    If Not IsDBNull(sqliteDR("abteilung").ToString) Then
-                        tempUser.Abteilung = sqliteDR("abteilung").ToString
+                    If Not IsDBNull(sqlDR("abteilung").ToString) Then
+                        tempUser.Abteilung = sqlDR("abteilung").ToString
                     Else
                         tempUser.Abteilung = String.Empty
                     End If
-                    If Not IsDBNull(sqliteDR("farbe").ToString) Then
-                        tempUser.Farbe = sqliteDR("farbe").ToString
+                    If Not IsDBNull(sqlDR("farbe").ToString) Then
+                        tempUser.Farbe = sqlDR("farbe").ToString
                     Else
                         tempUser.Farbe = String.Empty
                     End If
-                    If Not IsDBNull(sqliteDR("cbxOverSaveVersion")) Then
-                        tempUser.Setting_ckb_OverSaveVersion = IntToBoolean(CInt(sqliteDR("cbxOverSaveVersion")))
+                    If Not IsDBNull(sqlDR("cbxOverSaveVersion")) Then
+                        tempUser.Setting_ckb_OverSaveVersion = IntToBoolean(CInt(sqlDR("cbxOverSaveVersion")))
                     Else
                         tempUser.Setting_ckb_OverSaveVersion = False
                     End If
-                    If Not IsDBNull(sqliteDR("cbxGlobalePostfachsuche")) Then
+                    If Not IsDBNull(sqlDR("cbxGlobalePostfachsuche")) Then
                         tempUser.Setting_ckb_GlobalePostfachsuche = IntToBoolean(
-                               CInt(sqliteDR("cbxGlobalePostfachsuche")))
+                               CInt(sqlDR("cbxGlobalePostfachsuche")))
                     Else
                         tempUser.Setting_ckb_GlobalePostfachsuche = False
                     End If
-                    If Not IsDBNull(sqliteDR("cbxGlobalePostfachsucheOpen")) Then
+                    If Not IsDBNull(sqlDR("cbxGlobalePostfachsucheOpen")) Then
                         tempUser.Setting_ckb_GlobalePostfachsucheOpen = IntToBoolean(
-                               CInt(sqliteDR("cbxGlobalePostfachsucheOpen")))
+                               CInt(sqlDR("cbxGlobalePostfachsucheOpen")))
                     Else
                         tempUser.Setting_ckb_GlobalePostfachsucheOpen = False
                     End If
-                    If Not IsDBNull(sqliteDR("bi")) Then
-                        tempUser.BI = IntToBoolean(CInt(sqliteDR("bi")))
+                    If Not IsDBNull(sqlDR("bi")) Then
+                        tempUser.BI = IntToBoolean(CInt(sqlDR("bi")))
                     Else
                         tempUser.BI = False
                     End If
-                    If Not IsDBNull(sqliteDR("uuid")) Then
-                        tempUser.Uuid = sqliteDR("uuid").ToString
+                    If Not IsDBNull(sqlDR("uuid")) Then
+                        tempUser.Uuid = sqlDR("uuid").ToString
                     Else
                         tempUser.Uuid = String.Empty
                     End If
@@ -302,8 +302,8 @@ Public Module LoginRepository
         Catch ex As Exception
             MsgBox("Fehler in GetUserList: " & ex.Message.ToString)
         Finally
-            sqliteCmd.Dispose()
-            If sqliteDR IsNot Nothing Then sqliteDR.Close()
+            sqlCmd.Dispose()
+            If sqlDR IsNot Nothing Then sqlDR.Close()
             If Not sqlConnection2.State = ConnectionState.Closed Then
                 sqlConnection2.Close()
                 sqlConnection2.Dispose()
@@ -314,75 +314,75 @@ Public Module LoginRepository
     End Function
 
     Public Function GetUser(ByVal username As String) As User
-        Dim templist As New User
+        Dim tempUser As New User
 
         Dim sqlQuery As String = "SELECT * FROM account WHERE Username = @username"
 
         Dim sqlConnection2 As New SqlClient.SqlConnection(mssqlConStr)
-        Dim sqliteCmd As New SqlClient.SqlCommand(sqlQuery, sqlConnection2)
-        sqliteCmd.Parameters.AddWithValue("@username", If(username, String.Empty))
-        Dim sqliteDR As SqlClient.SqlDataReader = Nothing
+        Dim sqlCmd As New SqlClient.SqlCommand(sqlQuery, sqlConnection2)
+        sqlCmd.Parameters.AddWithValue("@username", If(username, String.Empty))
+        Dim sqlDR As SqlClient.SqlDataReader = Nothing
 
         Try
             If Not sqlConnection2.State = ConnectionState.Open Then sqlConnection2.Open()
-            sqliteDR = sqliteCmd.ExecuteReader
-            If sqliteDR IsNot Nothing AndAlso sqliteDR.HasRows Then
-                Do While sqliteDR.Read = True
-                    templist.Id = sqliteDR("id")
-                    templist.Username = sqliteDR("username").ToString
-                    templist.Password = sqliteDR("pwd").ToString
-                    templist.FirstName = sqliteDR("firstname").ToString
-                    templist.LastName = sqliteDR("lastname").ToString
-                    templist.FilePath = sqliteDR("filepath").ToString
+            sqlDR = sqlCmd.ExecuteReader
+            If sqlDR IsNot Nothing AndAlso sqlDR.HasRows Then
+                Do While sqlDR.Read = True
+                    tempUser.Id = sqlDR("id")
+                    tempUser.Username = sqlDR("username").ToString
+                    tempUser.Password = sqlDR("pwd").ToString
+                    tempUser.FirstName = sqlDR("firstname").ToString
+                    tempUser.LastName = sqlDR("lastname").ToString
+                    tempUser.FilePath = sqlDR("filepath").ToString
 
-                    If Not IsDBNull(sqliteDR("isActive")) Then
-                        templist.UserActive = CInt(sqliteDR("isActive"))
+                    If Not IsDBNull(sqlDR("isActive")) Then
+                        tempUser.UserActive = CInt(sqlDR("isActive"))
                     Else
-                        templist.UserActive = 0 'False
+                        tempUser.UserActive = 0 'False
                     End If
-                    If Not IsDBNull(sqliteDR("lastActive")) Then
-                        templist.LastActiv = sqliteDR("lastActive").ToString
+                    If Not IsDBNull(sqlDR("lastActive")) Then
+                        tempUser.LastActiv = sqlDR("lastActive").ToString
                     Else
-                        templist.LastActiv = String.Empty
+                        tempUser.LastActiv = String.Empty
                     End If
-                    If Not IsDBNull(sqliteDR("abteilung")) Then
-                        templist.Abteilung = sqliteDR("abteilung").ToString
+                    If Not IsDBNull(sqlDR("abteilung")) Then
+                        tempUser.Abteilung = sqlDR("abteilung").ToString
                     Else
-                        templist.Abteilung = String.Empty
+                        tempUser.Abteilung = String.Empty
                     End If
-                    If Not IsDBNull(sqliteDR("farbe")) Then
-                        templist.Farbe = sqliteDR("farbe").ToString
+                    If Not IsDBNull(sqlDR("farbe")) Then
+                        tempUser.Farbe = sqlDR("farbe").ToString
                     Else
-                        templist.Farbe = String.Empty
-                    End If
-
-                    If Not IsDBNull(sqliteDR("cbxOverSaveVersion")) Then
-                        templist.Setting_ckb_OverSaveVersion = IntToBoolean(CInt(sqliteDR("cbxOverSaveVersion")))
-                    Else
-                        templist.Setting_ckb_OverSaveVersion = False
-                    End If
-                    If Not IsDBNull(sqliteDR("cbxGlobalePostfachsuche")) Then
-                        templist.Setting_ckb_GlobalePostfachsuche = IntToBoolean(
-                            CInt(sqliteDR("cbxGlobalePostfachsuche")))
-                    Else
-                        templist.Setting_ckb_GlobalePostfachsuche = False
-                    End If
-                    If Not IsDBNull(sqliteDR("cbxGlobalePostfachsucheOpen")) Then
-                        templist.Setting_ckb_GlobalePostfachsucheOpen = IntToBoolean(
-                            CInt(sqliteDR("cbxGlobalePostfachsucheOpen")))
-                    Else
-                        templist.Setting_ckb_GlobalePostfachsucheOpen = False
-                    End If
-                    If Not IsDBNull(sqliteDR("bi")) Then
-                        templist.BI = IntToBoolean(CInt(sqliteDR("bi")))
-                    Else
-                        templist.BI = False
+                        tempUser.Farbe = String.Empty
                     End If
 
-                    If Not IsDBNull(sqliteDR("uuid")) Then
-                        templist.Uuid = sqliteDR("uuid").ToString
+                    If Not IsDBNull(sqlDR("cbxOverSaveVersion")) Then
+                        tempUser.Setting_ckb_OverSaveVersion = IntToBoolean(CInt(sqlDR("cbxOverSaveVersion")))
                     Else
-                        templist.Uuid = String.Empty
+                        tempUser.Setting_ckb_OverSaveVersion = False
+                    End If
+                    If Not IsDBNull(sqlDR("cbxGlobalePostfachsuche")) Then
+                        tempUser.Setting_ckb_GlobalePostfachsuche = IntToBoolean(
+                            CInt(sqlDR("cbxGlobalePostfachsuche")))
+                    Else
+                        tempUser.Setting_ckb_GlobalePostfachsuche = False
+                    End If
+                    If Not IsDBNull(sqlDR("cbxGlobalePostfachsucheOpen")) Then
+                        tempUser.Setting_ckb_GlobalePostfachsucheOpen = IntToBoolean(
+                            CInt(sqlDR("cbxGlobalePostfachsucheOpen")))
+                    Else
+                        tempUser.Setting_ckb_GlobalePostfachsucheOpen = False
+                    End If
+                    If Not IsDBNull(sqlDR("bi")) Then
+                        tempUser.BI = IntToBoolean(CInt(sqlDR("bi")))
+                    Else
+                        tempUser.BI = False
+                    End If
+
+                    If Not IsDBNull(sqlDR("uuid")) Then
+                        tempUser.Uuid = sqlDR("uuid").ToString
+                    Else
+                        tempUser.Uuid = String.Empty
                     End If
                 Loop
             End If
@@ -393,85 +393,85 @@ Public Module LoginRepository
         Catch ex As Exception
             MsgBox("Fehler in GetUser: " & ex.Message.ToString)
         Finally
-            sqliteCmd.Dispose()
-            If sqliteDR IsNot Nothing Then sqliteDR.Close()
+            sqlCmd.Dispose()
+            If sqlDR IsNot Nothing Then sqlDR.Close()
             If Not sqlConnection2.State = ConnectionState.Closed Then
                 sqlConnection2.Close()
                 sqlConnection2.Dispose()
             End If
         End Try
 
-        Return templist
+        Return tempUser
     End Function
     Public Function GetUserFromID(ByVal id As Integer) As User
-        Dim templist As New User
+        Dim tempUser As New User
 
         Dim sqlQuery As String = "SELECT * FROM account WHERE ID = " & id
 
         Dim sqlConnection2 As New SqlClient.SqlConnection(mssqlConStr)
-        Dim sqliteCmd As New SqlClient.SqlCommand(sqlQuery, sqlConnection2)
-        Dim sqliteDR As SqlClient.SqlDataReader = Nothing
+        Dim sqlCmd As New SqlClient.SqlCommand(sqlQuery, sqlConnection2)
+        Dim sqlDR As SqlClient.SqlDataReader = Nothing
 
         Try
             If Not sqlConnection2.State = ConnectionState.Open Then sqlConnection2.Open()
-            sqliteDR = sqliteCmd.ExecuteReader
-            If sqliteDR IsNot Nothing AndAlso sqliteDR.HasRows Then
-                Do While sqliteDR.Read = True
-                    templist.Id = sqliteDR("id")
-                    templist.Username = sqliteDR("username").ToString
-                    templist.Password = sqliteDR("pwd").ToString
-                    templist.FirstName = sqliteDR("firstname").ToString
-                    templist.LastName = sqliteDR("lastname").ToString
-                    templist.FilePath = sqliteDR("filepath").ToString
+            sqlDR = sqlCmd.ExecuteReader
+            If sqlDR IsNot Nothing AndAlso sqlDR.HasRows Then
+                Do While sqlDR.Read = True
+                    tempUser.Id = sqlDR("id")
+                    tempUser.Username = sqlDR("username").ToString
+                    tempUser.Password = sqlDR("pwd").ToString
+                    tempUser.FirstName = sqlDR("firstname").ToString
+                    tempUser.LastName = sqlDR("lastname").ToString
+                    tempUser.FilePath = sqlDR("filepath").ToString
 
-                    If Not IsDBNull(sqliteDR("isActive")) Then
-                        templist.UserActive = CInt(sqliteDR("isActive"))
+                    If Not IsDBNull(sqlDR("isActive")) Then
+                        tempUser.UserActive = CInt(sqlDR("isActive"))
                     Else
-                        templist.UserActive = 0 'False
+                        tempUser.UserActive = 0 'False
                     End If
-                    If Not IsDBNull(sqliteDR("lastActive")) Then
-                        templist.LastActiv = sqliteDR("lastActive").ToString
+                    If Not IsDBNull(sqlDR("lastActive")) Then
+                        tempUser.LastActiv = sqlDR("lastActive").ToString
                     Else
-                        templist.LastActiv = String.Empty
+                        tempUser.LastActiv = String.Empty
                     End If
-                    If Not IsDBNull(sqliteDR("abteilung")) Then
-                        templist.Abteilung = sqliteDR("abteilung").ToString
+                    If Not IsDBNull(sqlDR("abteilung")) Then
+                        tempUser.Abteilung = sqlDR("abteilung").ToString
                     Else
-                        templist.Abteilung = String.Empty
+                        tempUser.Abteilung = String.Empty
                     End If
-                    If Not IsDBNull(sqliteDR("farbe")) Then
-                        templist.Farbe = sqliteDR("farbe").ToString
+                    If Not IsDBNull(sqlDR("farbe")) Then
+                        tempUser.Farbe = sqlDR("farbe").ToString
                     Else
-                        templist.Farbe = String.Empty
-                    End If
-
-                    If Not IsDBNull(sqliteDR("cbxOverSaveVersion")) Then
-                        templist.Setting_ckb_OverSaveVersion = IntToBoolean(CInt(sqliteDR("cbxOverSaveVersion")))
-                    Else
-                        templist.Setting_ckb_OverSaveVersion = False
-                    End If
-                    If Not IsDBNull(sqliteDR("cbxGlobalePostfachsuche")) Then
-                        templist.Setting_ckb_GlobalePostfachsuche = IntToBoolean(
-                            CInt(sqliteDR("cbxGlobalePostfachsuche")))
-                    Else
-                        templist.Setting_ckb_GlobalePostfachsuche = False
-                    End If
-                    If Not IsDBNull(sqliteDR("cbxGlobalePostfachsucheOpen")) Then
-                        templist.Setting_ckb_GlobalePostfachsucheOpen = IntToBoolean(
-                            CInt(sqliteDR("cbxGlobalePostfachsucheOpen")))
-                    Else
-                        templist.Setting_ckb_GlobalePostfachsucheOpen = False
-                    End If
-                    If Not IsDBNull(sqliteDR("bi")) Then
-                        templist.BI = IntToBoolean(CInt(sqliteDR("bi")))
-                    Else
-                        templist.BI = False
+                        tempUser.Farbe = String.Empty
                     End If
 
-                    If Not IsDBNull(sqliteDR("uuid")) Then
-                        templist.Uuid = sqliteDR("uuid").ToString
+                    If Not IsDBNull(sqlDR("cbxOverSaveVersion")) Then
+                        tempUser.Setting_ckb_OverSaveVersion = IntToBoolean(CInt(sqlDR("cbxOverSaveVersion")))
                     Else
-                        templist.Uuid = String.Empty
+                        tempUser.Setting_ckb_OverSaveVersion = False
+                    End If
+                    If Not IsDBNull(sqlDR("cbxGlobalePostfachsuche")) Then
+                        tempUser.Setting_ckb_GlobalePostfachsuche = IntToBoolean(
+                            CInt(sqlDR("cbxGlobalePostfachsuche")))
+                    Else
+                        tempUser.Setting_ckb_GlobalePostfachsuche = False
+                    End If
+                    If Not IsDBNull(sqlDR("cbxGlobalePostfachsucheOpen")) Then
+                        tempUser.Setting_ckb_GlobalePostfachsucheOpen = IntToBoolean(
+                            CInt(sqlDR("cbxGlobalePostfachsucheOpen")))
+                    Else
+                        tempUser.Setting_ckb_GlobalePostfachsucheOpen = False
+                    End If
+                    If Not IsDBNull(sqlDR("bi")) Then
+                        tempUser.BI = IntToBoolean(CInt(sqlDR("bi")))
+                    Else
+                        tempUser.BI = False
+                    End If
+
+                    If Not IsDBNull(sqlDR("uuid")) Then
+                        tempUser.Uuid = sqlDR("uuid").ToString
+                    Else
+                        tempUser.Uuid = String.Empty
                     End If
                 Loop
             End If
@@ -482,15 +482,15 @@ Public Module LoginRepository
         Catch ex As Exception
             MsgBox("Fehler in GetUser: " & ex.Message.ToString)
         Finally
-            sqliteCmd.Dispose()
-            If sqliteDR IsNot Nothing Then sqliteDR.Close()
+            sqlCmd.Dispose()
+            If sqlDR IsNot Nothing Then sqlDR.Close()
             If Not sqlConnection2.State = ConnectionState.Closed Then
                 sqlConnection2.Close()
                 sqlConnection2.Dispose()
             End If
         End Try
 
-        Return templist
+        Return tempUser
     End Function
 
     Public Function GetUserActiv(ByVal name As String) As Boolean
@@ -574,15 +574,15 @@ Public Module LoginRepository
         Dim sqlQuery As String = "SELECT DISTINCT(preset_name) FROM Presets_Infoschreiben"
 
         Dim sqlConnection2 As New SqlClient.SqlConnection(mssqlConStr)
-        Dim sqliteCmd As New SqlClient.SqlCommand(sqlQuery, sqlConnection2)
-        Dim sqliteDR As SqlClient.SqlDataReader = Nothing
+        Dim sqlCmd As New SqlClient.SqlCommand(sqlQuery, sqlConnection2)
+        Dim sqlDR As SqlClient.SqlDataReader = Nothing
 
         Try
             If Not sqlConnection2.State = ConnectionState.Open Then sqlConnection2.Open()
-            sqliteDR = sqliteCmd.ExecuteReader
-            If sqliteDR IsNot Nothing AndAlso sqliteDR.HasRows Then
-                Do While sqliteDR.Read = True
-                    templist.Add(sqliteDR("preset_name").ToString)
+            sqlDR = sqlCmd.ExecuteReader
+            If sqlDR IsNot Nothing AndAlso sqlDR.HasRows Then
+                Do While sqlDR.Read = True
+                    templist.Add(sqlDR("preset_name").ToString)
                 Loop
             End If
         Catch ex As SqlClient.SqlException
@@ -590,8 +590,8 @@ Public Module LoginRepository
         Catch ex As Exception
             MsgBox("Fehler in GetInfoPresets: " & ex.Message.ToString)
         Finally
-            sqliteCmd.Dispose()
-            If sqliteDR IsNot Nothing Then sqliteDR.Close()
+            sqlCmd.Dispose()
+            If sqlDR IsNot Nothing Then sqlDR.Close()
             If Not sqlConnection2.State = ConnectionState.Closed Then
                 sqlConnection2.Close()
                 sqlConnection2.Dispose()
@@ -608,16 +608,16 @@ Public Module LoginRepository
                                     WHERE Presets_Infoschreiben.preset_name = @preset_name"
 
         Dim sqlConnection2 As New SqlClient.SqlConnection(mssqlConStr)
-        Dim sqliteCmd As New SqlClient.SqlCommand(sqlQuery, sqlConnection2)
-        sqliteCmd.Parameters.AddWithValue("@preset_name", If(preset_name, String.Empty))
-        Dim sqliteDR As SqlClient.SqlDataReader = Nothing
+        Dim sqlCmd As New SqlClient.SqlCommand(sqlQuery, sqlConnection2)
+        sqlCmd.Parameters.AddWithValue("@preset_name", If(preset_name, String.Empty))
+        Dim sqlDR As SqlClient.SqlDataReader = Nothing
 
         Try
             If Not sqlConnection2.State = ConnectionState.Open Then sqlConnection2.Open()
-            sqliteDR = sqliteCmd.ExecuteReader
-            If sqliteDR IsNot Nothing AndAlso sqliteDR.HasRows Then
-                Do While sqliteDR.Read = True
-                    templist.Add(sqliteDR("Username").ToString)
+            sqlDR = sqlCmd.ExecuteReader
+            If sqlDR IsNot Nothing AndAlso sqlDR.HasRows Then
+                Do While sqlDR.Read = True
+                    templist.Add(sqlDR("Username").ToString)
                 Loop
             End If
         Catch ex As SqlClient.SqlException
@@ -625,8 +625,8 @@ Public Module LoginRepository
         Catch ex As Exception
             MsgBox("Fehler in GetInfoPresets: " & ex.Message.ToString)
         Finally
-            sqliteCmd.Dispose()
-            If sqliteDR IsNot Nothing Then sqliteDR.Close()
+            sqlCmd.Dispose()
+            If sqlDR IsNot Nothing Then sqlDR.Close()
             If Not sqlConnection2.State = ConnectionState.Closed Then
                 sqlConnection2.Close()
                 sqlConnection2.Dispose()
@@ -703,16 +703,16 @@ Public Module LoginRepository
         Dim sqlQuery As String = "Select filepath from account where username = @username or uuid = @username"
 
         Dim sqlConnection2 As New SqlClient.SqlConnection(mssqlConStr)
-        Dim sqliteCmd As New SqlClient.SqlCommand(sqlQuery, sqlConnection2)
-        sqliteCmd.Parameters.AddWithValue("@username", If(username, String.Empty))
+        Dim sqlCmd As New SqlClient.SqlCommand(sqlQuery, sqlConnection2)
+        sqlCmd.Parameters.AddWithValue("@username", If(username, String.Empty))
 
         Try
             If Not sqlConnection2.State = ConnectionState.Open Then sqlConnection2.Open()
-            filePath = CStr(sqliteCmd.ExecuteScalar)
+            filePath = CStr(sqlCmd.ExecuteScalar)
         Catch ex As SqlClient.SqlException
             Throw
         Finally
-            sqliteCmd.Dispose()
+            sqlCmd.Dispose()
             If Not sqlConnection2.State = ConnectionState.Closed Then
                 sqlConnection2.Close()
             End If
@@ -725,16 +725,16 @@ Public Module LoginRepository
         If uuid = String.Empty Then Return String.Empty
 
         Dim connection As New SqlClient.SqlConnection(mssqlConStr)
-        Dim _sqlQuery = "select username from account where uuid = @uuid"
-        Dim _sqliteCmd = New SqlClient.SqlCommand(_sqlQuery, connection)
-        _sqliteCmd.Parameters.AddWithValue("@uuid", uuid)
+        Dim sqlQuery = "select username from account where uuid = @uuid"
+        Dim sqlCmd = New SqlClient.SqlCommand(sqlQuery, connection)
+        sqlCmd.Parameters.AddWithValue("@uuid", uuid)
 
         Dim result As String = ""
 
         Try
             connection.Open()
-            If _sqliteCmd.ExecuteScalar IsNot Nothing Then
-                result = _sqliteCmd.ExecuteScalar.ToString
+            If sqlCmd.ExecuteScalar IsNot Nothing Then
+                result = sqlCmd.ExecuteScalar.ToString
             Else
                 result = ""
             End If
@@ -742,7 +742,7 @@ Public Module LoginRepository
         Catch ex As Exception
             MsgBox(String.Format("Fehler in Mod_Accounts.GetUsernameByUuid Fehler: {0}", ex))
         Finally
-            _sqliteCmd.Dispose()
+            sqlCmd.Dispose()
             If connection.State = ConnectionState.Open Then
                 connection.Close()
                 connection.Dispose()
