@@ -316,14 +316,14 @@ Public Class Filemanager
                 Using g As Graphics = Graphics.FromImage(bmpSource)
                     g.DrawImage(SourceImage, New Rectangle(0, 0, Region.Width, Region.Height), Region, GraphicsUnit.Pixel)
                 End Using
-                GetPicturePart = DirectCast(bmpSource, Bitmap)
+                GetPicturePart = bmpSource
             Else
                 Dim bmpSource As Bitmap
                 bmpSource = New Bitmap(1, 1)
                 Using g As Graphics = Graphics.FromImage(bmpSource)
                     g.DrawImage(SourceImage, New Rectangle(0, 0, 1, 1), Region, GraphicsUnit.Pixel)
                 End Using
-                GetPicturePart = DirectCast(bmpSource, Bitmap)
+                GetPicturePart = bmpSource
             End If
         Catch ex As Exception
             MsgBox("Exception in filemanager-GetPicturePart: " & ex.Message)
@@ -347,7 +347,7 @@ Public Class Filemanager
                         ' "Scan_10"; anz is then 2, so "Scan_10" becomes "Scan_11".
                         correctString = correctString.Substring(0, correctString.Length - (1 + anz)) + "_" & indx
                     Else
-                        correctString = correctString.Substring(0, correctString.Length) + "_" & indx
+                        correctString = correctString + "_" & indx
                     End If
                     ' The digit count is taken before indx grows, so it matches the suffix just
                     ' written.
@@ -402,7 +402,7 @@ Public Class Filemanager
                             ' Removes "_(v" plus ")" (4 characters) and the old digits.
                             correctString = correctString.Substring(0, correctString.Length - (4 + anz)) + "_(v" & indx & ")"
                         Else
-                            correctString = correctString.Substring(0, correctString.Length) + "_(v" & indx & ")"
+                            correctString = correctString + "_(v" & indx & ")"
                         End If
                         anz = indx.ToString().Length
                         indx += 1
@@ -583,7 +583,7 @@ Public Class Filemanager
                 LoadBitmap = Nothing
             End If
         Catch ex As Exception
-            MsgBox("Exception in Leerseite-LoadBitmap: " + ex.Message.ToString + " , " + pfad)
+            MsgBox("Exception in Leerseite-LoadBitmap: " + ex.Message + " , " + pfad)
             Return Nothing
         End Try
     End Function

@@ -54,9 +54,9 @@ Public Module LoginRepository
                 MsgBox("Der Benutzer existiert nicht. Wenden Sie sich bitte an Ihre Administration.")
             End If
         Catch ex As SqlClient.SqlException
-            MsgBox("SQLException in VerifyAccount: " & ex.Message.ToString)
+            MsgBox("SQLException in VerifyAccount: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in VerifyAccount: " & ex.Message.ToString)
+            MsgBox("Fehler in VerifyAccount: " & ex.Message)
         Finally
             cmd.Dispose()
             cmdPassword.Dispose()
@@ -122,9 +122,9 @@ Public Module LoginRepository
                 MsgBox("Der Benutzer existiert schon und wird daher nicht angelegt.")
             End If
         Catch ex As SqlClient.SqlException
-            MsgBox("SQLException in AddUser exist: " & ex.Message.ToString)
+            MsgBox("SQLException in AddUser exist: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in AddUser exist: " & ex.Message.ToString)
+            MsgBox("Fehler in AddUser exist: " & ex.Message)
         Finally
             cmdUserExist.Dispose()
             cmdUserInsert.Dispose()
@@ -149,9 +149,9 @@ Public Module LoginRepository
             cmd.ExecuteNonQuery()
             cmd2.ExecuteNonQuery()
         Catch ex As SqlClient.SqlException
-            MsgBox("SqlException in DelUser: " & ex.Message.ToString)
+            MsgBox("SqlException in DelUser: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in DelUser: " & ex.Message.ToString)
+            MsgBox("Fehler in DelUser: " & ex.Message)
         Finally
             cmd.Dispose()
             cmd2.Dispose()
@@ -205,9 +205,9 @@ Public Module LoginRepository
             If Not sqlConnection1.State = ConnectionState.Open Then sqlConnection1.Open()
             cmd.ExecuteNonQuery()
         Catch ex As SqlClient.SqlException
-            MsgBox("SqlException in UpdateUser: " & ex.Message.ToString)
+            MsgBox("SqlException in UpdateUser: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in UpdateUser: " & ex.Message.ToString)
+            MsgBox("Fehler in UpdateUser: " & ex.Message)
         Finally
             cmd.Dispose()
             If Not sqlConnection1.State = ConnectionState.Closed Then
@@ -298,9 +298,9 @@ Public Module LoginRepository
                 Loop
             End If
         Catch ex As SqlClient.SqlException
-            MsgBox("SQLException in GetUserList: " & ex.Message.ToString)
+            MsgBox("SQLException in GetUserList: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in GetUserList: " & ex.Message.ToString)
+            MsgBox("Fehler in GetUserList: " & ex.Message)
         Finally
             sqlCmd.Dispose()
             If sqlDR IsNot Nothing Then sqlDR.Close()
@@ -389,9 +389,9 @@ Public Module LoginRepository
         Catch ex As SqlClient.SqlException
             MsgBox(
                 "Die Verbindung zum PostStream-Server konnte nicht hergestellt werden. Überprüfen Sie Ihr Netzwerk!" &
-                vbNewLine + vbNewLine + "SQLException in GetUser: " & ex.Message.ToString)
+                vbNewLine + vbNewLine + "SQLException in GetUser: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in GetUser: " & ex.Message.ToString)
+            MsgBox("Fehler in GetUser: " & ex.Message)
         Finally
             sqlCmd.Dispose()
             If sqlDR IsNot Nothing Then sqlDR.Close()
@@ -478,9 +478,9 @@ Public Module LoginRepository
         Catch ex As SQLiteException
             MsgBox(
                 "Die Verbindung zum PostStream-Server konnte nicht hergestellt werden. Überprüfen Sie Ihr Netzwerk!" &
-                vbNewLine + vbNewLine + "SQLException in GetUser: " & ex.Message.ToString)
+                vbNewLine + vbNewLine + "SQLException in GetUser: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in GetUser: " & ex.Message.ToString)
+            MsgBox("Fehler in GetUser: " & ex.Message)
         Finally
             sqlCmd.Dispose()
             If sqlDR IsNot Nothing Then sqlDR.Close()
@@ -507,9 +507,9 @@ Public Module LoginRepository
             check = IntToBoolean(CInt(cmdIsActiv.ExecuteScalar))
 
         Catch ex As SqlClient.SqlException
-            MsgBox("SQLException in GetUserActiv: " & ex.Message.ToString)
+            MsgBox("SQLException in GetUserActiv: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in GetUserActiv: " & ex.Message.ToString)
+            MsgBox("Fehler in GetUserActiv: " & ex.Message)
         Finally
             cmdIsActiv.Dispose()
             If Not sqlConnection1.State = ConnectionState.Closed Then
@@ -532,9 +532,9 @@ Public Module LoginRepository
             If Not sqlConnection2.State = ConnectionState.Open Then sqlConnection2.Open()
             cmd.ExecuteNonQuery()
         Catch ex As SqlClient.SqlException
-            MsgBox("SQLException In SetUserActiv: " & ex.Message.ToString)
+            MsgBox("SQLException In SetUserActiv: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in SetUserActiv: " & ex.Message.ToString)
+            MsgBox("Fehler in SetUserActiv: " & ex.Message)
         Finally
             cmd.Dispose()
             If Not sqlConnection2.State = ConnectionState.Closed Then
@@ -556,9 +556,9 @@ Public Module LoginRepository
             If Not sqlConnection2.State = ConnectionState.Open Then sqlConnection2.Open()
             cmd.ExecuteNonQuery()
         Catch ex As SqlClient.SqlException
-            MsgBox("SQLException in AddInfoPreset: " & ex.Message.ToString)
+            MsgBox("SQLException in AddInfoPreset: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in AddInfoPreset: " & ex.Message.ToString)
+            MsgBox("Fehler in AddInfoPreset: " & ex.Message)
         Finally
             cmd.Dispose()
             If Not sqlConnection2.State = ConnectionState.Closed Then
@@ -586,9 +586,9 @@ Public Module LoginRepository
                 Loop
             End If
         Catch ex As SqlClient.SqlException
-            MsgBox("SQLException in GetInfoPresets: " & ex.Message.ToString)
+            MsgBox("SQLException in GetInfoPresets: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in GetInfoPresets: " & ex.Message.ToString)
+            MsgBox("Fehler in GetInfoPresets: " & ex.Message)
         Finally
             sqlCmd.Dispose()
             If sqlDR IsNot Nothing Then sqlDR.Close()
@@ -621,9 +621,9 @@ Public Module LoginRepository
                 Loop
             End If
         Catch ex As SqlClient.SqlException
-            MsgBox("SQLiteException in GetInfoPresets: " & ex.Message.ToString)
+            MsgBox("SQLiteException in GetInfoPresets: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in GetInfoPresets: " & ex.Message.ToString)
+            MsgBox("Fehler in GetInfoPresets: " & ex.Message)
         Finally
             sqlCmd.Dispose()
             If sqlDR IsNot Nothing Then sqlDR.Close()
@@ -645,9 +645,9 @@ Public Module LoginRepository
             If Not sqlConnection2.State = ConnectionState.Open Then sqlConnection2.Open()
             cmd.ExecuteNonQuery()
         Catch ex As SqlClient.SqlException
-            MsgBox("SQLException in AddInfoPreset: " & ex.Message.ToString)
+            MsgBox("SQLException in AddInfoPreset: " & ex.Message)
         Catch ex As Exception
-            MsgBox("Fehler in AddInfoPreset: " & ex.Message.ToString)
+            MsgBox("Fehler in AddInfoPreset: " & ex.Message)
         Finally
             cmd.Dispose()
             If Not sqlConnection2.State = ConnectionState.Closed Then

@@ -58,7 +58,7 @@ Public Module SettingRepository
             Catch ex As SQLiteException
                 ' The error is shown and swallowed, so the caller cannot tell a failed update from
                 ' a successful one.
-                MsgBox("SQLiteException in SettingRepository.UpdSetting: " & ex.Message.ToString)
+                MsgBox("SQLiteException in SettingRepository.UpdSetting: " & ex.Message)
             Catch ex As Exception
                 MsgBox("Exception in SettingRepository.UpdSetting: " & ex.Message)
             Finally
@@ -96,7 +96,7 @@ Public Module SettingRepository
                     value = result.ToString
                 End If
             Catch ex As SQLiteException
-                MsgBox("SQLiteException in SettingRepository.GetSettingValuebyName: " & ex.Message.ToString)
+                MsgBox("SQLiteException in SettingRepository.GetSettingValuebyName: " & ex.Message)
                 ' The Finally block still runs before this Return, so the connection is always
                 ' closed.
                 Return value
@@ -140,7 +140,7 @@ Public Module SettingRepository
                     value = result.ToString
                 End If
             Catch ex As SQLiteException
-                MsgBox("SQLiteException in SettingRepository.GetSettingBeschreibungbyName: " & ex.Message.ToString)
+                MsgBox("SQLiteException in SettingRepository.GetSettingBeschreibungbyName: " & ex.Message)
                 Return value
             Catch ex As Exception
                 MsgBox("Exception in SettingRepository.GetSettingBeschreibungbyName: " & ex.Message)
