@@ -69,7 +69,7 @@ Public Class EmbeddedAssembly
 
         End Using
 
-        Dim isBadImage As Boolean = False
+        Dim tempFileIsCurrent As Boolean = False
         Dim tempFileName As [String] = ""
 
         Using sha As New SHA1CryptoServiceProvider()
@@ -86,20 +86,20 @@ Public Class EmbeddedAssembly
                 Dim hash2 As String = BitConverter.ToString(sha.ComputeHash(bb)).Replace("-", [String].Empty)
 
                 If hash = hash2 Then
-                    ' isBadImage is True when the cached temp file has the same SHA-1 as the
-                    ' embedded bytes, so the existing file is reused and not rewritten.
-                    isBadImage = True
+                    ' The cached temp file has the same SHA-1 as the embedded bytes, so the
+                    ' existing file is reused and not rewritten.
+                    tempFileIsCurrent = True
                 Else
-                    isBadImage = False
+                    tempFileIsCurrent = False
                 End If
 
             Else
-                isBadImage = False
+                tempFileIsCurrent = False
             End If
 
         End Using
 
-        If Not isBadImage Then
+        If Not tempFileIsCurrent Then
             '' Write the temporary file to disk
             File.WriteAllBytes(tempFileName, ba)
         End If
