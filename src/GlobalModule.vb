@@ -813,8 +813,8 @@ Public Module GlobalModule
         'Ipv4
 
         ' Alle Netzwerkinterfaces erhalten
-        Dim objMCLass As New ManagementObjectSearcher("SELECT * FROM Win32_NetworkAdapterConfiguration WHERE IPEnabled = True")
-        Dim colItems As ManagementObjectCollection = objMCLass.Get()
+        Dim searcher As New ManagementObjectSearcher("SELECT * FROM Win32_NetworkAdapterConfiguration WHERE IPEnabled = True")
+        Dim colItems As ManagementObjectCollection = searcher.Get()
         Dim currentSubnetMaske As String = String.Empty
 
         ' Only the first IP-enabled adapter is looked at, because every branch leaves the loop.

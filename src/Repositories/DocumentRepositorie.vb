@@ -20,27 +20,27 @@ Friend Module DocumentRepositorie
         Dim cmd As New SqlCommand(sqlstr, sqlCon)
         ' A Nothing guid is sent as an empty string, so the parameter always has a value.
         cmd.Parameters.AddWithValue("@guid", If(_guid, String.Empty))
-        Dim sqlda As SqlDataReader = Nothing
+        Dim sqlDR As SqlDataReader = Nothing
         Try
             If sqlCon.State <> ConnectionState.Open Then
                 sqlCon.Open()
             End If
-            sqlda = cmd.ExecuteReader()
+            sqlDR = cmd.ExecuteReader()
             ' Returns Nothing when no row matches. If several rows match, the values from the last
             ' row read are kept.
-            If sqlda.HasRows Then
+            If sqlDR.HasRows Then
                 ret = New Historie()
-                While sqlda.Read
-                    ret.Filename = sqlda.Item("filename").ToString
-                    ret.User_aktuell = sqlda.Item("user_aktuell").ToString
-                    ret.guid = sqlda.Item("VW_GUID").ToString
+                While sqlDR.Read
+                    ret.Filename = sqlDR.Item("filename").ToString
+                    ret.User_aktuell = sqlDR.Item("user_aktuell").ToString
+                    ret.guid = sqlDR.Item("VW_GUID").ToString
                 End While
             End If
         Catch ex As SqlException
             Throw
         Finally
-            If sqlda IsNot Nothing Then
-                sqlda.Close()
+            If sqlDR IsNot Nothing Then
+                sqlDR.Close()
             End If
             cmd.Dispose()
             If sqlCon.State <> ConnectionState.Closed Then
@@ -60,16 +60,16 @@ Friend Module DocumentRepositorie
         Dim sqlCon As New SqlConnection(conStr)
         Dim cmd As New SqlCommand(sqlstr, sqlCon)
         cmd.Parameters.AddWithValue("@guid", If(_guid, String.Empty))
-        Dim sqlda As SqlDataReader = Nothing
+        Dim sqlDR As SqlDataReader = Nothing
         Try
             If sqlCon.State <> ConnectionState.Open Then
                 sqlCon.Open()
             End If
-            sqlda = cmd.ExecuteReader()
+            sqlDR = cmd.ExecuteReader()
             ' With no matching row the result stays "".
-            If sqlda.HasRows Then
-                While sqlda.Read
-                    ret = sqlda.Item("filename").ToString
+            If sqlDR.HasRows Then
+                While sqlDR.Read
+                    ret = sqlDR.Item("filename").ToString
                     If ret IsNot String.Empty Then
                         Exit While
                     End If
@@ -79,8 +79,8 @@ Friend Module DocumentRepositorie
             Throw
         Finally
             cmd.Dispose()
-            If sqlda IsNot Nothing Then
-                sqlda.Close()
+            If sqlDR IsNot Nothing Then
+                sqlDR.Close()
             End If
             If sqlCon.State <> ConnectionState.Closed Then
                 sqlCon.Close()
