@@ -646,7 +646,7 @@ Public Module GlobalModule
             Dest = Path.Combine(destDir, filename)
         Next
 
-        If (IO.File.Exists(Source) AndAlso Path.GetExtension(Source).ToLower.Equals(".msi")) Then
+        If IO.File.Exists(Source) Then
             ' GetLastWriteTime returns a 1601 date for a missing file. A missing local copy
             ' therefore counts as older, and the update is reported as available.
             If (File.GetLastWriteTime(Source) > File.GetLastWriteTime(Dest)) Then
